@@ -14,7 +14,7 @@ Namespace CrystalDecisions.Windows.Forms
         Public Property ActiveViewIndex As Integer
         Public Property ReuseParameterValuesOnRefresh As Boolean
         Public Property ToolPanelView As ToolPanelViewType
-        Private ReadOnly View As New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .Dock = DockStyle.Fill}
+        Private ReadOnly View As New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Both, .WordWrap = False, .Dock = DockStyle.Fill}
         Private Source As Object
 
         Public Sub New()
@@ -29,6 +29,7 @@ Namespace CrystalDecisions.Windows.Forms
                 Source = value
                 Dim report = TryCast(value, ReportDocument)
                 View.Text = If(report Is Nothing, "", String.Join(vbCrLf, report.TextLines()))
+                View.Select(0, 0)
             End Set
         End Property
 
