@@ -203,10 +203,9 @@ Namespace CrystalDecisions.CrystalReports.Engine
 
         ' The report file (see Load) that gives back this report's current state.
         Private Function Definition() As List(Of String)
-            Dim d As New List(Of String)
+            Dim d As New List(Of String) From {"Title=" & SummaryInfo.ReportTitle, "Author=" & SummaryInfo.ReportAuthor, "Comments=" & SummaryInfo.ReportComments}
             For Each doc In {Me}.Concat(ReportDefinition.ReportObjects.Cast(Of SubreportObject).Select(Function(o) o.Report))
                 If doc IsNot Me Then d.Add("Subreport=" & doc.Name)
-                If doc Is Me Then d.AddRange({"Title=" & SummaryInfo.ReportTitle, "Author=" & SummaryInfo.ReportAuthor, "Comments=" & SummaryInfo.ReportComments})
                 d.Add("Formula=" & doc.RecordSelectionFormula)
                 For Each t As Table In doc.Database.Tables
                     d.Add("Table=" & t.Name)
