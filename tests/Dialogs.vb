@@ -1,0 +1,56 @@
+Imports System.Linq
+Imports System.Reflection
+
+''' <summary>
+''' Test helper: plays the user at the modal windows a run opens. A WinForms timer on the test's thread
+''' ticks inside every modal loop; it records each message box's text and answers it, and hands any
+''' other new form to the action registered for its type name (or its title).
+''' </summary>
+Public Class Dialogs
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Public Answer As Func(Of String, DialogResult) = Function(text) DialogResult.OK
+    Private ReadOnly actions As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly seen As New HashSet(Of Form)
+    Private WithEvents timer As New Timer With {.Interval = 100}
+
+    Public Sub New()
+        timer.Start()
+    End Sub
+
+    ''' <summary>Runs action once on each form whose type name or title is name, when it shows.</summary>
+    Public Sub OnForm(ByVal name As String, ByVal action As Action(Of Form))
+        actions(name) = action
+    End Sub
+
+    Private Sub timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f.Visible OrElse seen.Contains(f) Then Continue For
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim text As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                Messages.Add(text)
+                seen.Add(f)
+                f.DialogResult = Answer(text)
+            ElseIf actions.ContainsKey(f.GetType().Name) OrElse actions.ContainsKey(f.Text) Then
+                seen.Add(f)
+                Dim action As Action(Of Form) = If(actions.ContainsKey(f.GetType().Name), actions(f.GetType().Name), actions(f.Text))
+                action(f)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Keeps the message loop running until done is true or the time is up.</summary>
+    Public Shared Function WaitFor(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 20) As Boolean
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do Until done() OrElse Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return done()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class
