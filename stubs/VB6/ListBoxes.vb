@@ -51,6 +51,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             End Get
             Set(ByVal value As String)
                 Dim strPath As String = System.IO.Path.GetFullPath(value)
+                If strPath.Length > System.IO.Path.GetPathRoot(strPath).Length Then strPath = strPath.TrimEnd(System.IO.Path.DirectorySeparatorChar)
                 Dim strDirs() As String = Directory.GetDirectories(strPath)
                 Array.Sort(strDirs, StringComparer.OrdinalIgnoreCase)
                 Items.Clear()
