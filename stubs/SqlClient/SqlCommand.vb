@@ -40,7 +40,8 @@ Namespace Global.System.Data.SqlClient
                 c.Parameters.Clear()
                 c.CommandText = Rewrite(statement)
                 For Each arg As Match In Regex.Matches(exec.Groups(2).Value, "'((?:[^']|'')*)'|\[((?:[^\]]|\]\])*)\]|([^\s,]+)")
-                    c.Parameters.Add(New SqliteParameter With {.Value = (arg.Groups(1).Value & arg.Groups(2).Value & arg.Groups(3).Value).Replace("''", "'").Replace("]]", "]")})
+                    c.Parameters.Add(New SqliteParameter With {.Value = If(arg.Groups(1).Success, arg.Groups(1).Value.Replace("''", "'"),
+                                                                           If(arg.Groups(2).Success, arg.Groups(2).Value.Replace("]]", "]"), arg.Value))})
                 Next
             Else
                 c.CommandText = Rewrite(CommandText)
