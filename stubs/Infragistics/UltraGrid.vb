@@ -150,7 +150,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim col = view.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
             If i >= 0 AndAlso col IsNot Nothing Then
                 view.CurrentCell = view(col.Index, i)
-            ElseIf act Is Nothing Then
+            Else
                 view.CurrentCell = Nothing
                 view.ClearSelection()
             End If
@@ -184,11 +184,6 @@ Namespace Infragistics.Win.UltraWinGrid
             view.Focus()
         End Sub
 
-        Protected Overrides Sub OnContextMenuStripChanged(e As EventArgs)
-            MyBase.OnContextMenuStripChanged(e)
-            view.ContextMenuStrip = ContextMenuStrip
-        End Sub
-
         Private Sub view_CellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs) Handles view.CellValueNeeded
             If e.RowIndex < Shown.Count Then e.Value = Shown(e.RowIndex).Cells(e.ColumnIndex).Text
         End Sub
@@ -210,27 +205,18 @@ Namespace Infragistics.Win.UltraWinGrid
             If Not busy AndAlso view.CurrentCell IsNot Nothing AndAlso view.CurrentCell.RowIndex < Shown.Count Then ActiveRow = Shown(view.CurrentCell.RowIndex)
         End Sub
 
-        ' A left click sorts (Ctrl adds a column to the sort); a right click offers the column's values as a filter.
+        ' A left click on a header sorts (Ctrl adds a column to the sort).
         Private Sub view_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles view.ColumnHeaderMouseClick
+            If e.Button <> MouseButtons.Left Then Return
             Dim band = DisplayLayout.Bands(0), c = band.Columns(e.ColumnIndex)
-            If e.Button = MouseButtons.Right AndAlso DisplayLayout.Override.AllowRowFiltering = DefaultableBoolean.True Then
-                filterColumn = c
-                filterMenu.Items.Clear()
-                filterMenu.Items.Add("(All)")
-                For Each t In Rows.Select(Function(r) r.Cells(c.Index).Text).Distinct().OrderBy(Function(s) s)
-                    filterMenu.Items.Add(t)
-                Next
-                filterMenu.Show(view, view.PointToClient(Cursor.Position))
-            ElseIf e.Button = MouseButtons.Left Then
-                Dim desc = band.SortedColumns.Contains(c) AndAlso Not c.Descending
-                If (ModifierKeys And Keys.Control) = 0 Then band.SortedColumns.Clear()
-                band.SortedColumns.Remove(c)
-                band.SortedColumns.Add(c)
-                c.Descending = desc
-                SortRows(Rows)
-                ShowRows()
-                RaiseEvent AfterSortChange(Me, New BandEventArgs)
-            End If
+            Dim desc = band.SortedColumns.Contains(c) AndAlso Not c.Descending
+            If (ModifierKeys And Keys.Control) = 0 Then band.SortedColumns.Clear()
+            band.SortedColumns.Remove(c)
+            band.SortedColumns.Add(c)
+            c.Descending = desc
+            SortRows(Rows)
+            ShowRows()
+            RaiseEvent AfterSortChange(Me, New BandEventArgs)
         End Sub
 
         Private Sub filterMenu_ItemClicked(sender As Object, e As ToolStripItemClickedEventArgs) Handles filterMenu.ItemClicked
@@ -270,8 +256,20 @@ Namespace Infragistics.Win.UltraWinGrid
             OnKeyPress(e)
         End Sub
 
+        ' A right click on a header, when row filtering is allowed, opens a menu of the column's values to filter
+        ' by instead of the grid's menu.
         Private Sub view_MouseDown(sender As Object, e As MouseEventArgs) Handles view.MouseDown
             columnState = String.Join(",", From c In view.Columns.Cast(Of DataGridViewColumn) Select c.DisplayIndex & ":" & c.Width)
+            Dim hit = view.HitTest(e.X, e.Y)
+            If e.Button <> MouseButtons.Right OrElse hit.Type <> DataGridViewHitTestType.ColumnHeader OrElse
+                DisplayLayout.Override.AllowRowFiltering <> DefaultableBoolean.True Then Return
+            filterColumn = DisplayLayout.Bands(0).Columns(hit.ColumnIndex)
+            filterMenu.Items.Clear()
+            filterMenu.Items.Add("(All)")
+            For Each t In Rows.Select(Function(r) r.Cells(hit.ColumnIndex).Text).Distinct().OrderBy(Function(s) s)
+                filterMenu.Items.Add(t)
+            Next
+            view.ContextMenuStrip = filterMenu
         End Sub
 
         ' A drag that moved or resized a column ends as AfterColPosChanged.
@@ -280,6 +278,10 @@ Namespace Infragistics.Win.UltraWinGrid
                 RaiseEvent AfterColPosChanged(Me, New AfterColPosChangedEventArgs)
             End If
             OnMouseUp(e)
+        End Sub
+
+        Private Sub filterMenu_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles filterMenu.Closed
+            view.ContextMenuStrip = Nothing
         End Sub
 
         Private Class GridView
