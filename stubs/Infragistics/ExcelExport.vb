@@ -45,7 +45,7 @@ Namespace Infragistics.Win.UltraWinGrid.ExcelExport
         Public Function Export(grid As UltraGrid, fileName As String) As Infragistics.Excel.Workbook
             Dim book As New Infragistics.Excel.Workbook
             RaiseEvent BeginExport(Me, New BeginExportEventArgs(book))
-            Dim cols = grid.DisplayLayout.Bands.Take(1).SelectMany(Function(b) b.Columns).Where(Function(c) Not c.Hidden).OrderBy(Function(c) c.View.DisplayIndex).ToList()
+            Dim cols = grid.DisplayLayout.Bands.Take(1).SelectMany(Function(b) b.Columns).Where(Function(c) Not c.Hidden).OrderBy(Function(c) c.View.Index).ToList()
             Dim x = <?xml version="1.0"?>
                     <?mso-application progid="Excel.Sheet"?>
                     <Workbook>

@@ -32,7 +32,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub Save(stream As Stream, Optional categories As PropertyCategories = PropertyCategories.All)
             Dim x = <Layout><%= From b In Bands Select
                                 <Band Index=<%= b.Index %>><%= From c In b.Columns Select
-                                    <Column Key=<%= c.Key %> Position=<%= c.View.DisplayIndex %> Width=<%= c.View.Width %>
+                                    <Column Key=<%= c.Key %> Position=<%= c.View.Index %> Width=<%= c.View.Width %>
                                         Hidden=<%= c.Hidden %> Caption=<%= c.Header.Caption %> Sort=<%= b.SortedColumns.IndexOf(c) %>
                                         Descending=<%= c.Descending %>><%= From f In b.ColumnFilters Where f.Column Is c
                                                                            From v In f.FilterConditions Select <Filter Value=<%= v.Value %>/> %>
@@ -57,7 +57,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim found = From xc In xb.<Column> Let c = b.Columns.FirstOrDefault(Function(col) col.Key = xc.@Key)
                             Where c IsNot Nothing Select xc, c
                 For Each p In found.OrderBy(Function(q) CInt(q.xc.@Position))
-                    If CInt(p.xc.@Position) >= 0 Then p.c.View.DisplayIndex = Math.Min(CInt(p.xc.@Position), b.Columns.Count - 1)
+                    Grid.MoveColumn(p.c, CInt(p.xc.@Position))
                     p.c.View.Width = CInt(p.xc.@Width)
                     p.c.Hidden = CBool(p.xc.@Hidden)
                     p.c.Header.Caption = p.xc.@Caption
@@ -154,6 +154,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Header = New ColumnHeader(Me)
             View.HeaderText = dc.Caption
             View.Name = dc.ColumnName
+            View.Tag = Me
         End Sub
 
         Public Property Hidden As Boolean

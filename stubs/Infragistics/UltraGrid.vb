@@ -13,6 +13,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Private busy As Boolean
         Private filterColumn As UltraGridColumn
         Private columnState As String
+        Private downColumn As Integer
         Friend Shown As New List(Of UltraGridRow)
         Public ReadOnly Property DisplayLayout As UltraGridLayout
         Public ReadOnly Property Rows As New RowsCollection
@@ -130,6 +131,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' Shows the rows of band 0 that the filters let through, in their sorted order.
         Friend Sub ShowRows()
+            Dim marked = Selected.Rows
             busy = True
             Shown = Rows.Where(Function(r) Not r.IsFilteredOut).ToList()
             view.RowCount = 0
@@ -141,6 +143,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Next
             Next
             ShowActive()
+            marked.ForEach(Sub(r) SetSelected(r, True))
             busy = False
             view.Invalidate()
         End Sub
@@ -184,8 +187,12 @@ Namespace Infragistics.Win.UltraWinGrid
             view.Focus()
         End Sub
 
+        Private Function CellAt(row As Integer, col As Integer) As UltraGridCell
+            Return Shown(row).Cells(CType(view.Columns(col).Tag, UltraGridColumn).Index)
+        End Function
+
         Private Sub view_CellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs) Handles view.CellValueNeeded
-            If e.RowIndex < Shown.Count Then e.Value = Shown(e.RowIndex).Cells(e.ColumnIndex).Text
+            If e.RowIndex < Shown.Count Then e.Value = CellAt(e.RowIndex, e.ColumnIndex).Text
         End Sub
 
         ' Colours each row from its own appearance, then the active-row, alternate-row and row appearances.
@@ -201,14 +208,21 @@ Namespace Infragistics.Win.UltraWinGrid
             If active AndAlso Not fore.IsEmpty Then e.CellStyle.SelectionForeColor = fore
         End Sub
 
+        Private Sub view_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles view.CellPainting
+            Dim back As Color
+            If e.RowIndex = -1 AndAlso e.ColumnIndex >= 0 Then back = CType(view.Columns(e.ColumnIndex).Tag, UltraGridColumn).Header.Appearance.BackColor
+            If e.ColumnIndex = -1 AndAlso e.RowIndex >= 0 AndAlso e.RowIndex < Shown.Count Then back = Shown(e.RowIndex).RowSelectorAppearance.BackColor
+            If Not back.IsEmpty Then e.CellStyle.BackColor = back
+        End Sub
+
         Private Sub view_CurrentCellChanged(sender As Object, e As EventArgs) Handles view.CurrentCellChanged
             If Not busy AndAlso view.CurrentCell IsNot Nothing AndAlso view.CurrentCell.RowIndex < Shown.Count Then ActiveRow = Shown(view.CurrentCell.RowIndex)
         End Sub
 
         ' A left click on a header sorts (Ctrl adds a column to the sort).
         Private Sub view_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles view.ColumnHeaderMouseClick
-            If e.Button <> MouseButtons.Left Then Return
-            Dim band = DisplayLayout.Bands(0), c = band.Columns(e.ColumnIndex)
+            If e.Button <> MouseButtons.Left OrElse e.ColumnIndex <> downColumn OrElse columnState <> ColumnLayout() Then Return
+            Dim band = DisplayLayout.Bands(0), c As UltraGridColumn = view.Columns(e.ColumnIndex).Tag
             Dim desc = band.SortedColumns.Contains(c) AndAlso Not c.Descending
             If (ModifierKeys And Keys.Control) = 0 Then band.SortedColumns.Clear()
             band.SortedColumns.Remove(c)
@@ -236,13 +250,13 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private Sub view_CellMouseEnter(sender As Object, e As DataGridViewCellEventArgs) Handles view.CellMouseEnter
             If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso e.RowIndex < Shown.Count Then
-                RaiseEvent MouseEnterElement(Me, New UIElementEventArgs(New CellUIElement(Shown(e.RowIndex).Cells(e.ColumnIndex))))
+                RaiseEvent MouseEnterElement(Me, New UIElementEventArgs(New CellUIElement(CellAt(e.RowIndex, e.ColumnIndex))))
             End If
         End Sub
 
         Private Sub view_CellMouseLeave(sender As Object, e As DataGridViewCellEventArgs) Handles view.CellMouseLeave
             If e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso e.RowIndex < Shown.Count Then
-                RaiseEvent MouseLeaveElement(Me, New UIElementEventArgs(New CellUIElement(Shown(e.RowIndex).Cells(e.ColumnIndex))))
+                RaiseEvent MouseLeaveElement(Me, New UIElementEventArgs(New CellUIElement(CellAt(e.RowIndex, e.ColumnIndex))))
             End If
         End Sub
 
@@ -256,28 +270,50 @@ Namespace Infragistics.Win.UltraWinGrid
             OnKeyPress(e)
         End Sub
 
+        Private Function ColumnLayout() As String
+            Return String.Join(",", From c In view.Columns.Cast(Of DataGridViewColumn) Select c.Name & ":" & c.Width)
+        End Function
+
         ' A right click on a header, when row filtering is allowed, opens a menu of the column's values to filter
         ' by instead of the grid's menu.
         Private Sub view_MouseDown(sender As Object, e As MouseEventArgs) Handles view.MouseDown
-            columnState = String.Join(",", From c In view.Columns.Cast(Of DataGridViewColumn) Select c.DisplayIndex & ":" & c.Width)
+            columnState = ColumnLayout()
             Dim hit = view.HitTest(e.X, e.Y)
-            If e.Button <> MouseButtons.Right OrElse hit.Type <> DataGridViewHitTestType.ColumnHeader OrElse
-                DisplayLayout.Override.AllowRowFiltering <> DefaultableBoolean.True Then Return
-            filterColumn = DisplayLayout.Bands(0).Columns(hit.ColumnIndex)
+            downColumn = If(hit.Type = DataGridViewHitTestType.ColumnHeader, hit.ColumnIndex, -1)
+            If e.Button <> MouseButtons.Right OrElse downColumn < 0 OrElse DisplayLayout.Override.AllowRowFiltering <> DefaultableBoolean.True Then Return
+            filterColumn = view.Columns(downColumn).Tag
             filterMenu.Items.Clear()
             filterMenu.Items.Add("(All)")
-            For Each t In Rows.Select(Function(r) r.Cells(hit.ColumnIndex).Text).Distinct().OrderBy(Function(s) s)
+            For Each t In Rows.Select(Function(r) r.Cells(filterColumn.Index).Text).Distinct().OrderBy(Function(s) s)
                 filterMenu.Items.Add(t)
             Next
             view.ContextMenuStrip = filterMenu
         End Sub
 
-        ' A drag that moved or resized a column ends as AfterColPosChanged.
+        ' Dragging a header onto another moves the column there. A move or a resize ends as AfterColPosChanged,
+        ' checked once the view has finished with the mouse.
         Private Sub view_MouseUp(sender As Object, e As MouseEventArgs) Handles view.MouseUp
-            If columnState <> String.Join(",", From c In view.Columns.Cast(Of DataGridViewColumn) Select c.DisplayIndex & ":" & c.Width) Then
-                RaiseEvent AfterColPosChanged(Me, New AfterColPosChangedEventArgs)
-            End If
+            Dim hit = view.HitTest(e.X, e.Y)
+            Dim target = If(e.Button = MouseButtons.Left AndAlso hit.Type = DataGridViewHitTestType.ColumnHeader, hit.ColumnIndex, downColumn)
+            view.BeginInvoke(New Action(Sub() ColumnsChanged(target)))
             OnMouseUp(e)
+        End Sub
+
+        Private Sub ColumnsChanged(target As Integer)
+            If columnState = ColumnLayout() AndAlso downColumn >= 0 AndAlso target <> downColumn Then MoveColumn(view.Columns(downColumn).Tag, target)
+            If columnState <> ColumnLayout() Then RaiseEvent AfterColPosChanged(Me, New AfterColPosChangedEventArgs)
+        End Sub
+
+        Friend Sub MoveColumn(c As UltraGridColumn, position As Integer)
+            If c.View.DataGridView IsNot view Then Return
+            busy = True
+            view.Columns.Remove(c.View)
+            view.Columns.Insert(Math.Min(position, view.Columns.Count), c.View)
+            For Each col As DataGridViewColumn In view.Columns
+                col.DisplayIndex = col.Index
+            Next
+            ShowActive()
+            busy = False
         End Sub
 
         Private Sub filterMenu_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles filterMenu.Closed
@@ -293,10 +329,18 @@ Namespace Infragistics.Win.UltraWinGrid
                 [ReadOnly] = True
                 AllowUserToAddRows = False
                 AllowUserToDeleteRows = False
-                AllowUserToOrderColumns = True
                 SelectionMode = DataGridViewSelectionMode.FullRowSelect
                 EnableHeadersVisualStyles = False
             End Sub
+
+            ' Enter stays on the active row and reaches KeyDown, as in the grid.
+            Protected Overrides Function ProcessDialogKey(keyData As Keys) As Boolean
+                Return (keyData And Keys.KeyCode) <> Keys.Enter AndAlso MyBase.ProcessDialogKey(keyData)
+            End Function
+
+            Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean
+                Return e.KeyCode <> Keys.Enter AndAlso MyBase.ProcessDataGridViewKey(e)
+            End Function
         End Class
     End Class
 
