@@ -368,7 +368,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Private ReadOnly grid As UltraGrid
 
         Friend Sub New(grid As UltraGrid)
-            MyBase.New(grid.Rows.Where(Function(r) grid.IsSelected(r)))
+            MyBase.New(grid.SelectedList())
             Me.grid = grid
         End Sub
 

@@ -150,14 +150,18 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private Sub ShowActive()
             Dim i = Shown.IndexOf(act)
-            Dim col = view.Columns.GetFirstColumn(DataGridViewElementStates.Visible)
+            Dim col = view.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.Visible)
             If i >= 0 AndAlso col IsNot Nothing Then
-                view.CurrentCell = view(col.Index, i)
+                If view.CurrentCellAddress.Y <> i Then view.CurrentCell = view(col.Index, i)
             Else
                 view.CurrentCell = Nothing
                 view.ClearSelection()
             End If
         End Sub
+
+        Friend Function SelectedList() As IEnumerable(Of UltraGridRow)
+            Return From r In view.SelectedRows.Cast(Of DataGridViewRow)() Where r.Index < Shown.Count Order By r.Index Select Shown(r.Index)
+        End Function
 
         Friend Function IsSelected(row As UltraGridRow) As Boolean
             Dim i = Shown.IndexOf(row)
