@@ -62,6 +62,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 view.Columns.Clear()
                 DisplayLayout.Bands.Clear()
                 Rows.Clear()
+                Shown.Clear()
                 If table IsNot Nothing Then
                     AddBand(table, Nothing, Nothing)
                     AddRows(DisplayLayout.Bands(0), table.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted), Rows)
@@ -304,8 +305,10 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Private Sub ColumnsChanged(target As Integer)
+            If columnState Is Nothing Then Return
             If columnState = ColumnLayout() AndAlso downColumn >= 0 AndAlso target <> downColumn Then MoveColumn(view.Columns(downColumn).Tag, target)
             If columnState <> ColumnLayout() Then RaiseEvent AfterColPosChanged(Me, New AfterColPosChangedEventArgs)
+            columnState = Nothing
         End Sub
 
         Friend Sub MoveColumn(c As UltraGridColumn, position As Integer)
