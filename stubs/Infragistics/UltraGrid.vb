@@ -217,7 +217,9 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim back As Color
             If e.RowIndex = -1 AndAlso e.ColumnIndex >= 0 Then back = CType(view.Columns(e.ColumnIndex).Tag, UltraGridColumn).Header.Appearance.BackColor
             If e.ColumnIndex = -1 AndAlso e.RowIndex >= 0 AndAlso e.RowIndex < Shown.Count Then back = Shown(e.RowIndex).RowSelectorAppearance.BackColor
-            If Not back.IsEmpty Then e.CellStyle.BackColor = back
+            If back.IsEmpty Then Return
+            e.CellStyle.BackColor = back
+            e.CellStyle.SelectionBackColor = back
         End Sub
 
         Private Sub view_CurrentCellChanged(sender As Object, e As EventArgs) Handles view.CurrentCellChanged
