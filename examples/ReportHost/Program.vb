@@ -6,6 +6,10 @@ Module Program
     <STAThread()>
     Sub Main(ByVal args() As String)
         Dim report As New clsReportInterface.ComTest
+        ' A COM host hands over empty strings, never Nothing.
+        For Each p As Reflection.PropertyInfo In report.GetType().GetProperties()
+            If p.PropertyType Is GetType(String) AndAlso p.CanWrite Then p.SetValue(report, "", Nothing)
+        Next
         For Each arg As String In args
             Dim i As Integer = arg.IndexOf("="c)
             If i <= 0 Then Continue For
