@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Linq
 Imports Xunit
 Imports clsReportInterface
+Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 ''' <summary>Part 001's jobs, each run from ComTest as a host drives it.</summary>
 Public Class ReportJobsTests
@@ -40,6 +41,53 @@ Public Class ReportJobsTests
         Assert.Empty(Run(New ComTest With {.UserID = "viewer", .OutputType = "display web document", .WebDocumentID = "9"}))
         Assert.False(File.Exists(Path.Combine(UserFolder(""), "escape.pdf")))
     End Sub
+
+    <Fact>
+    Public Sub AddWebDocumentStoresTheChosenFileAndReopensWhereTheUserLeftOff()
+        db.Exec("INSERT INTO tblAgency (AgencyID, AgencyRef, AgencyName) VALUES (5, 'A005', 'Northside Pantry')")
+        Dim docs As String = Directory.CreateDirectory(Path.Combine(work, "docs")).FullName
+        Dim bytes As Byte() = Enumerable.Range(0, 4096).Select(Function(i) CByte(i * 7 Mod 256)).ToArray()
+        File.WriteAllBytes(Path.Combine(docs, "contract.pdf"), bytes)
+        File.WriteAllBytes(Path.Combine(docs, "note.doc"), New Byte(99) {})
+        File.WriteAllText(Path.Combine(docs, "readme.txt"), "not a document")
+        Dim settings As Object = GetType(ComTest).Assembly.GetType("clsReportInterface.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        CType(settings, Configuration.ApplicationSettingsBase).Reset()
+        Dim title As String = Nothing, listed As String() = Nothing, size As Size, folder As String = Nothing
+        Run(AddDocument(), "frmDragDrop", Sub(f)
+                                              title = f.Text
+                                              f.Size = New Size(640, 480)
+                                              Find(Of VB6.DirListBox)(f, "DirListBox1").Path = docs
+                                              Dim files = Find(Of VB6.FileListBox)(f, "FileListBox1")
+                                              listed = files.Items.Cast(Of String).ToArray()
+                                              files.SelectedItem = "contract.pdf"
+                                              Find(Of TextBox)(f, "txtComment").Text = "Signed contract"
+                                              Find(Of Button)(f, "cmdAdd").PerformClick()
+                                          End Sub)
+        Run(AddDocument(), "frmDragDrop", Sub(f)
+                                              size = f.Size
+                                              folder = Find(Of VB6.DirListBox)(f, "DirListBox1").Path
+                                              Find(Of VB6.FileListBox)(f, "FileListBox1").SelectedItem = "note.doc"
+                                              Find(Of Button)(f, "cmdAdd").PerformClick()
+                                          End Sub)
+        Assert.Equal("Attach files for Agency Northside Pantry - A005", title)
+        Assert.Equal({"contract.pdf", "note.doc"}, listed)
+        Assert.Equal(New Size(640, 480), size)
+        Assert.Equal(docs, folder)
+        Dim row As DataRow = db.Table("SELECT * FROM tblWebDocument").Rows.Cast(Of DataRow).Single()
+        Assert.Equal({"Contract", "A005", "5", "contract.pdf", "pdf", "Agency", "Adobe Acrobat", "clerk", "Signed contract"},
+                     {"WebDocumentType", "EntityRef", "EntityID", "FileName", "FileExtension", "EntityType", "FileType", "UserName", "Comment"}.Select(Function(c) CStr(row(c))))
+        Assert.Equal(Today, CDate(row("UploadDate")).Date)
+        Run(New ComTest With {.UserID = "clerk", .OutputType = "display web document", .WebDocumentID = CStr(row("WebDocumentID"))})
+        Assert.Equal(bytes, File.ReadAllBytes(Path.Combine(UserFolder("clerk"), "contract.pdf")))
+    End Sub
+
+    Private Shared Function AddDocument() As ComTest
+        Return New ComTest With {.UserID = "clerk", .OutputType = "Add Web Document", .WebDocumentType = "Contract", .EntityType = "Agency", .EntityID = "5", .EntityRef = "A005"}
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
 
     Private Function Run(ByVal report As ComTest, Optional ByVal onForm As String = Nothing, Optional ByVal action As Action(Of Form) = Nothing) As List(Of String)
         report.ConnectionString = db.ConnectionString

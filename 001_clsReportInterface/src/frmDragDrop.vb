@@ -94,7 +94,7 @@ Public Class frmDragDrop
         If ds.Tables(0).Rows.Count > 0 Then
 
             For Each row As Object In ds.Tables(0).Rows
-                Me.Text = "Attach files for " & WebDocument.EntityType & row(WebDocument.EntityType & "Name") & " - " & row(WebDocument.EntityType & "Ref")
+                Me.Text = "Attach files for " & WebDocument.EntityType & " " & row(WebDocument.EntityType & "Name") & " - " & row(WebDocument.EntityType & "Ref")
 
             Next
         End If
