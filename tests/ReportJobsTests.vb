@@ -81,6 +81,54 @@ Public Class ReportJobsTests
         Assert.Equal(bytes, File.ReadAllBytes(Path.Combine(UserFolder("clerk"), "contract.pdf")))
     End Sub
 
+    <Fact>
+    Public Sub NamedReportIsExportedPrintedAndPreviewedAsTheCodeSetItUp()
+        SeedSales()
+        Dim pdf As String = Path.Combine(work, "sales.pdf")
+        Assert.Empty(Run(Sales("Export", pdf)))
+        AssertShows(PdfText(pdf))
+        Assert.Empty(Run(Sales("Print No Dialog", "Office Laser", 2)))
+        Dim printed As String() = Directory.GetFiles(Environ("CRYSTAL_PRINT_DIR"), "Office Laser-*.txt")
+        Assert.Equal(2, printed.Length)
+        AssertShows(File.ReadAllText(printed(0)))
+        AssertShows(File.ReadAllText(printed(1)))
+        Assert.Empty(Run(Sales("Preview")))
+        Dim view As Form = OpenForm("frmViewReport")
+        Assert.Equal("Monthly Sales", view.Text)
+        AssertShows(Find(Of Control)(view, "rptViewer").Controls(0).Text)
+        view.Close()
+    End Sub
+
+    Private Sub SeedSales()
+        db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Northside Food Bank')")
+        db.Exec("INSERT INTO tblReport (ReportID, FileName, Description) VALUES (1, 'rptSales.rpt', 'Monthly Sales')")
+        File.WriteAllLines(Path.Combine(reports, "rptSales.rpt"), {"Title=Sales", "Author=Report Designer", "Formula={tblOrder.PickedUp} = 1", "Table=tblOrder",
+            "Subreport=Lines", "Parameter=MinQty|NumberParameter|Smallest quantity|1", "Parameter=Region|StringParameter|Region|South", "Table=tblOrderDet"})
+    End Sub
+
+    Private Shared Function Sales(ByVal outputType As String, Optional ByVal destination As String = "", Optional ByVal copies As Integer = 0) As ComTest
+        Return New ComTest With {.Application = "Daldatec", .UserID = "analyst", .ReportName = "rptSales.rpt", .OutputType = outputType, .OutputDestination = destination,
+            .Copies = copies, .SelectSQL = "{tblOrder.AgencyID} = 5", .FriendlySelectSQL = "Agency is Northside Pantry", .Parameters = "MinQty=3" & Chr(255) & "Region=North"}
+    End Function
+
+    ''' <summary>What the run set on rptSales.rpt: title from tblReport, author from tblFoodBank, comments, formula, parameters.</summary>
+    Private Shared Sub AssertShows(ByVal rendering As String)
+        For Each line As String In {"Title: Monthly Sales", "Author: Northside Food Bank", "Comments: Agency is Northside Pantry",
+                                    "Record selection formula: {tblOrder.PickedUp} = 1 AND {tblOrder.AgencyID} = 5", "Parameter Lines.MinQty: 3", "Parameter Lines.Region: North"}
+            Assert.Contains(line, rendering)
+        Next
+    End Sub
+
+    Private Shared Function PdfText(ByVal file As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("pdftotext", "-layout """ & file & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return p.StandardOutput.ReadToEnd()
+        End Using
+    End Function
+
+    Private Shared Function OpenForm(ByVal typeName As String) As Form
+        Return Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = typeName)
+    End Function
+
     Private Shared Function AddDocument() As ComTest
         Return New ComTest With {.UserID = "clerk", .OutputType = "Add Web Document", .WebDocumentType = "Contract", .EntityType = "Agency", .EntityID = "5", .EntityRef = "A005"}
     End Function

@@ -318,13 +318,14 @@ Partial Public Class ComTest
                             ds1.Dispose()
                             GC.Collect()
                             Exit Sub
-                        ' These six exports go straight to processing; other names export nothing
-                        ' here, and both then fall through to skip_delete with autorun True unless
-                        ' the receipt-to-order destination reset it.
+                        ' Every named export goes straight to processing, and then falls through
+                        ' to skip_delete with autorun True unless the receipt-to-order destination
+                        ' reset it.
                         Case "rptagencyinvoice.rpt", "rptdonorreceipt.rpt", "rptcreditmemo.rpt", _
                             "rptorderhardcopy.rpt", "rptpoform.rpt", "rptprereceipt.rpt"
                             Process_Report(objReportData, False)
                         Case Else
+                            Process_Report(objReportData, False)
                     End Select
                     ds.Clear()
                     ds.Dispose()
