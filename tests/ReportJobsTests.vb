@@ -99,6 +99,34 @@ Public Class ReportJobsTests
         view.Close()
     End Sub
 
+    <Fact>
+    Public Sub CustomCopyWinsAndAMainParameterGetsOneParamRow()
+        db.Exec("INSERT INTO tblReport (ReportID, FileName) VALUES (2, 'rptStock.rpt')")
+        File.WriteAllLines(Path.Combine(reports, "rptStock.rpt"), {"Title=Standard Stock", "Formula={tblLog.LogType} = 'OUT'"})
+        File.WriteAllLines(Path.Combine(custom, "rptStock.rpt"), {"Title=Custom Stock", "Author=Stock Desk", "Formula={tblLog.LogType} = 'IN'",
+            "Parameter=Warehouse|StringParameter|Warehouse name|Main"})
+        Dim txt As String = Path.Combine(work, "stock.txt")
+        Assert.Empty(Run(Stock(txt)))
+        ' No tblReport description keeps the file's title; an application other than Daldatec keeps its author.
+        Assert.Equal({"Title" & vbTab & "Custom Stock", "Author" & vbTab & "Stock Desk", "Comments" & vbTab,
+                      "Record selection formula" & vbTab & "{tblLog.LogType} = 'IN' AND {tblLog.DonorID} = 2 AND {tblLog.WarehouseID} = 1",
+                      "Parameter Warehouse" & vbTab & "East"}, File.ReadAllLines(txt))
+        Dim added As String = "2|PARAM1|TEXT|Warehouse name|?Warehouse|Main"
+        Assert.Equal({added}, ReportDet())
+        Assert.Empty(Run(Stock(txt)))
+        Assert.Equal({added}, ReportDet())
+    End Sub
+
+    Private Shared Function Stock(ByVal destination As String) As ComTest
+        Return New ComTest With {.Application = "Pantry", .UserID = "analyst", .ReportName = "rptStock.rpt", .OutputType = "Export", .OutputDestination = destination,
+            .SelectSQL = "{tblLog.DonorID} = 2", .AutoSQL = "{tblLog.WarehouseID} = 1", .Parameters = "Warehouse=East"}
+    End Function
+
+    Private Function ReportDet() As String()
+        Return db.Table("SELECT ReportID || '|' || SortSelect || '|' || DataType || '|' || DisplayName || '|' || FieldName || '|' || ComboValue FROM tblReportDet").
+            Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray()
+    End Function
+
     Private Sub SeedSales()
         db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Northside Food Bank')")
         db.Exec("INSERT INTO tblReport (ReportID, FileName, Description) VALUES (1, 'rptSales.rpt', 'Monthly Sales')")

@@ -278,7 +278,17 @@ Namespace CrystalDecisions.CrystalReports.Engine
     Public Class SummaryInfo
         Public Property ReportTitle As String = ""
         Public Property ReportAuthor As String = ""
-        Public Property ReportComments As String = ""
+        Private Comments As String = ""
+
+        ' Crystal reads comments set to Nothing (a host's unset text) as empty.
+        Public Property ReportComments As String
+            Get
+                Return Comments
+            End Get
+            Set(value As String)
+                Comments = If(value, "")
+            End Set
+        End Property
     End Class
 
     Public Class PrintOptions
