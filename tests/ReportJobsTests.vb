@@ -127,6 +127,43 @@ Public Class ReportJobsTests
             Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray()
     End Function
 
+    <Fact>
+    Public Sub ViewerExportsTheShownReportAsTheChosenType()
+        SeedSales()
+        Run(Sales("Preview"))
+        Dim view As Form = OpenForm("frmViewReport"), here As String = Environment.CurrentDirectory
+        ' Under Mono C:\Exported\ lies in the current folder, where the file layer reads it as C:/Exported/
+        ' while Directory.CreateDirectory makes one folder named "C:\Exported\" (which only rm removes): the machine must have C:/Exported.
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(work, "C:", "Exported")).Parent.Parent.FullName
+        Try
+            Find(Of ComboBox)(view, "exportTypesList").SelectedItem = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
+            Find(Of Button)(view, "exportByType").PerformClick()
+            Assert.Equal("The action was successful.", Find(Of Label)(view, "message").Text)
+            AssertShows(PdfText(Path.Combine(work, "C:", "Exported", "PortableDoc.pdf")))
+        Finally
+            Environment.CurrentDirectory = here
+            view.Close()
+            Process.Start("rm", "-r " & work).WaitForExit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConfirmationAfterTheRunTakesYesOrNo()
+        SeedSales()
+        For Each yes As Boolean In {True, False}
+            Dim report As ComTest = Sales("Preview")
+            report.ConfirmationMessage = "Did the report show the right month?"
+            report.ConfirmationResult = Not yes
+            Run(report)
+            Dim confirm As Form = OpenForm("frmConfirm")
+            Assert.Equal("Daldatec", confirm.Text)
+            Assert.Equal(report.ConfirmationMessage, Find(Of Label)(confirm, "Label1").Text)
+            Find(Of Button)(confirm, If(yes, "Button1", "Button2")).PerformClick()
+            Assert.Equal(yes, report.ConfirmationResult)
+            Assert.True(Dialogs.WaitFor(Function() Application.OpenForms.Count = 0))
+        Next
+    End Sub
+
     Private Sub SeedSales()
         db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Northside Food Bank')")
         db.Exec("INSERT INTO tblReport (ReportID, FileName, Description) VALUES (1, 'rptSales.rpt', 'Monthly Sales')")

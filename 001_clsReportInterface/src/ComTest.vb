@@ -116,6 +116,7 @@ Partial Public Class ComTest
             ' route later overrides them.
             .ConfirmationMessage = ConfirmationMessage
             .ConfirmationResult = ConfirmationResult
+            m_Report_Info = objReportData
 
             ' Check_Log_File is called before the first Debug_to_Log of this run.
             Check_Log_File(objReportData)
@@ -705,13 +706,15 @@ skip_delete:
     Private m_ConfirmationMessage As String
 
     ''' <summary>
-    ''' Defaults to False until the caller sets it.
+    ''' Defaults to False until the caller sets it; after a run it reads that run's answer in frmConfirm.
     ''' </summary>
     Public Property ConfirmationResult() As Boolean
         Get
+            If Not m_Report_Info Is Nothing Then m_ConfirmationResult = m_Report_Info.ConfirmationResult
             ConfirmationResult = m_ConfirmationResult
         End Get
         Set(ByVal value As Boolean)
+            m_Report_Info = Nothing
             m_ConfirmationResult = value
         End Set
     End Property
