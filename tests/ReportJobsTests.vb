@@ -164,6 +164,48 @@ Public Class ReportJobsTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub GetReportStuffRunsANamedReportOnTheCallersObjectElseOpensThePicker()
+        SeedSales()
+        Dim host As New ComTest With {.ConnectionString = db.ConnectionString, .UserID = "analyst", .OutputType = "Initial Load"}
+        host.Execute_Report()
+        Dim pdf As String = Path.Combine(work, "sales.pdf")
+        Dim info As New Report_Stuff With {.Application = "Daldatec", .UserID = "analyst", .ReportName = "rptSales.rpt", .OutputType = "Export", .OutputDestination = pdf,
+            .ReportLocation = reports, .CustomReportLocation = custom, .ConnectionStringParsed = host.SQLConn.ConnectionString, .SQLConn = host.SQLConn,
+            .SelectSQL = "{tblOrder.AgencyID} = 5", .FriendlySelectSQL = "Agency is Northside Pantry", .Parameters = "MinQty=3" & Chr(255) & "Region=North"}
+        Assert.Same(info, host.Get_Report_Stuff(info))
+        AssertShows(PdfText(pdf))
+        Dim picker As New Report_Stuff With {.Application = "Daldatec", .UserID = "analyst", .ReportGroup = "Finance", .SQLConn = host.SQLConn}
+        Dim shown As Report_Stuff = Nothing
+        Using dialogs As New Dialogs
+            dialogs.OnForm("frmReport", Sub(f)
+                                            shown = CType(f, frmReport).Report_Info
+                                            f.Close()
+                                        End Sub)
+            Assert.Same(picker, host.Get_Report_Stuff(picker))
+        End Using
+        Assert.Equal({"analyst", "Finance"}, {shown.UserID, shown.ReportGroup})
+    End Sub
+
+    <Fact>
+    Public Sub DebugFileGetsALineForEachStepOfTheRunInANewUserFolder()
+        SeedSales()
+        Dim log As String = Path.Combine(UserFolder("newcomer"), "debug.log")
+        Assert.False(Directory.Exists(UserFolder("newcomer")))
+        Dim report As ComTest = Sales("Export", Path.Combine(work, "sales.pdf"))
+        report.UserID = "newcomer"
+        report.DebugFile = log
+        Assert.Empty(Run(report))
+        Dim lines As String() = File.ReadAllLines(log), at As Integer = -1
+        For Each stepLine As String In {"Invoked Report Interface", "We opened SQL Connection with", "About to load the report in Load_The_Report",
+                                        "Testing for Custom Parameters", "About to process the report", "Setting up the report in Setup_Report",
+                                        "Setting report parameters", "Exporting report"}
+            at = Array.FindIndex(lines, at + 1, Function(l) l.Contains(": " & stepLine))
+            Assert.True(at >= 0, stepLine)
+        Next
+        Assert.All(lines, Sub(l) Assert.Matches("^\d\d/\d\d/\d{4} \d\d:\d\d:\d\d [AP]M: ", l))
+    End Sub
+
     Private Sub SeedSales()
         db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Northside Food Bank')")
         db.Exec("INSERT INTO tblReport (ReportID, FileName, Description) VALUES (1, 'rptSales.rpt', 'Monthly Sales')")
@@ -178,9 +220,10 @@ Public Class ReportJobsTests
 
     ''' <summary>What the run set on rptSales.rpt: title from tblReport, author from tblFoodBank, comments, formula, parameters.</summary>
     Private Shared Sub AssertShows(ByVal rendering As String)
+        Dim lines As IEnumerable(Of String) = rendering.Split({vbCr, vbLf, vbFormFeed}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim())
         For Each line As String In {"Title: Monthly Sales", "Author: Northside Food Bank", "Comments: Agency is Northside Pantry",
                                     "Record selection formula: {tblOrder.PickedUp} = 1 AND {tblOrder.AgencyID} = 5", "Parameter Lines.MinQty: 3", "Parameter Lines.Region: North"}
-            Assert.Contains(line, rendering)
+            Assert.Contains(line, lines)
         Next
     End Sub
 
