@@ -92,6 +92,16 @@ Public Class ReportJobsTests
         Assert.Equal(2, printed.Length)
         AssertShows(File.ReadAllText(printed(0)))
         AssertShows(File.ReadAllText(printed(1)))
+        Dim preset As Decimal, defaults As Integer = Directory.GetFiles(Environ("CRYSTAL_PRINT_DIR"), "Default-*.txt").Length
+        Assert.Empty(Run(Sales("Print with Dialog", "", 2), "Print", Sub(f)
+                                                                      Dim copies As NumericUpDown = f.Controls.Cast(Of Control).Single(Function(c) c.Text = "Copies").Controls.OfType(Of NumericUpDown).Single()
+                                                                      preset = copies.Value
+                                                                      copies.Value = 3
+                                                                      f.Controls.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick()
+                                                                  End Sub))
+        Assert.Equal(2D, preset)
+        ' With no printers here the dialog's printer is the default one.
+        Assert.Equal(defaults + 3, Directory.GetFiles(Environ("CRYSTAL_PRINT_DIR"), "Default-*.txt").Length)
         Assert.Empty(Run(Sales("Preview")))
         Dim view As Form = OpenForm("frmViewReport")
         Assert.Equal("Monthly Sales", view.Text)
