@@ -50,6 +50,7 @@ Public Class ReportJobsTests
         File.WriteAllBytes(Path.Combine(docs, "contract.pdf"), bytes)
         File.WriteAllBytes(Path.Combine(docs, "note.doc"), New Byte(99) {})
         File.WriteAllText(Path.Combine(docs, "readme.txt"), "not a document")
+        ' A fresh user's My.Settings: Mono keeps them under ~/.local/share across runs, where a deleted folder would break Load.
         Dim settings As Object = GetType(ComTest).Assembly.GetType("clsReportInterface.My.MySettings").GetProperty("Default").GetValue(Nothing)
         CType(settings, Configuration.ApplicationSettingsBase).Reset()
         Dim title As String = Nothing, listed As String() = Nothing, size As Size, folder As String = Nothing
