@@ -9,6 +9,8 @@ Public Class ReportManagerTests
     Private ReadOnly db As New TestDb
     Private ReadOnly reports As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "reports-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly machine As String = Environment.MachineName
+    Private failure As Exception
+    Private ReadOnly printer As String = "Office" & Guid.NewGuid().ToString("N")
 
     <Fact>
     Public Sub NamedReportWithParametersAsksForThemSavesThemAndPrintsWithThem()
@@ -27,14 +29,13 @@ Public Class ReportManagerTests
         WriteReport("rptParams.rpt", "Title=Parameters", "Parameter=Beg Date|DateParameter|Beginning", "Parameter=Closed|BooleanParameter|Closed too",
                     "Parameter=Minimum|NumberParameter|Minimum", "Parameter=Region|StringParameter|Region",
                     "Parameter=Agency|StringParameter|Agency", "Parameter=Note|StringParameter|Note")
-        Dim printer = "Office" & Guid.NewGuid().ToString("N")
         Dim host = NewHost("rptParams.rpt", "Print No Dialog", "Agency")
         host.OutputDestination = printer
         host.Copies = 1
         Dim shown As New List(Of String)
 
         Using d As New Dialogs
-            d.OnForm("frmReport", Sub(f)
+            d.OnForm("frmReport", Steps(Sub(f)
                                       Dim setup = CType(f.Controls.Find("TabSetup", True)(0), TabPage)
                                       For i = 1 To 6
                                           Dim c = setup.Controls.Find("PARAM" & i & "Value", True).Single()
@@ -47,10 +48,11 @@ Public Class ReportManagerTests
                                       setup.Controls.Find("PARAM4Value", True)(0).Text = "West"
                                       setup.Controls.Find("PARAM6Value", True)(0).Text = "weekly"
                                       Click(f, "cmdOK")
-                                  End Sub)
+                                  End Sub))
             host.Execute_Report()
         End Using
 
+        Assert.Null(failure)
         Assert.Equal({"DateTimePicker:2024-01-15", "CheckBox:True", "TextBox:25", "ComboBox:South[North,South,West]",
                       "ComboBox:Bread Basket[Bread Basket,Soup Kitchen]", "TextBox:none"}, shown)
         Dim saved = db.Table("SELECT ParameterName, ParameterValue FROM tblReportUseParameter WHERE ReportUseID = 7").Rows.Cast(Of DataRow).
@@ -61,13 +63,76 @@ Public Class ReportManagerTests
         Assert.Equal("weekly", saved("Note"))
         Assert.Equal(#1/15/2024#, CDate(saved("Beg Date")))
         Assert.NotEqual("2024-02-01 10:00:00", db.Table("SELECT LastRun FROM tblReportUse WHERE ReportUseID = 7").Rows(0)(0).ToString())
-        Dim printed = IO.File.ReadAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), printer & "-1.txt"))
+        Dim printed = PrintedText()
         Assert.Contains("Title: Parameter Report", printed)
         Assert.Contains("Parameter Closed: False", printed)
         Assert.Contains("Parameter Minimum: 40", printed)
         Assert.Contains("Parameter Region: West", printed)
         Assert.Contains("Parameter Agency: Bread Basket", printed)
         Assert.Contains("Parameter Note: weekly", printed)
+    End Sub
+
+    <Fact>
+    Public Sub ManagerListsShownGroupsKeepsMyReportsSwitchesOutputRunsAndRemembersItsLayout()
+        db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Lakeside Food Bank')")
+        db.Exec("INSERT INTO tblReportGroup VALUES ('Agency', 1), ('Finance', 1), ('Hidden', 0), ('INTERNAL', 1)")
+        db.Exec("INSERT INTO tblReport VALUES (1, 'rptAgencyList.rpt', 'Agency List', 'Agency', NULL), (2, 'rptLedger.rpt', 'Ledger', 'Finance', 'by month'), " &
+                "(3, 'rptBudget.rpt', 'Budget', 'Finance', NULL), (4, 'rptSecret.rpt', 'Secret', 'INTERNAL', NULL)")
+        db.Exec("INSERT INTO tblMyReports VALUES (1, 'rptAgencyList.rpt', 'tester', 'Agency List')")
+        WriteReport("rptLedger.rpt", "Title=Ledger file")
+        Dim host = NewHost("", "", "Agency", "Daldatec")
+        host.OutputDestination = printer
+        host.Copies = 1
+        Dim seen As New List(Of String), myReports As New List(Of String), captions As New List(Of String)
+        Using d As New Dialogs
+            d.OnForm("frmReport", Steps(Sub(f)
+                                      Dim combo = CType(f.Controls.Find("cmbReports", True)(0), ComboBox)
+                                      Dim grid = CType(f.Controls.Find("DataGridReports", True)(0), UltraGrid)
+                                      seen.Add(String.Join(",", combo.Items.Cast(Of DataRowView).Select(Function(r) r("ReportGroup"))))
+                                      seen.Add(Descriptions(grid))
+                                      combo.SelectedValue = "Finance"
+                                      seen.Add(Descriptions(grid))
+                                      seen.Add(String.Join(",", grid.DisplayLayout.Bands(0).Columns.Where(Function(c) Not c.Hidden).Select(Function(c) c.Key)))
+                                      Click(f, "cmdShowMyReports")
+                                      seen.Add(Descriptions(grid))
+                                      combo.SelectedValue = "Finance"
+                                      DoubleClick(grid, grid.Rows(0))
+                                      For i = 1 To 2
+                                          myReports.Add(f.Controls.Find("cmdMyReports", True)(0).Text)
+                                          Click(f, "cmdMyReports")
+                                          myReports.Add(String.Join(",", db.Table("SELECT FileName FROM tblMyReports WHERE UserName = 'tester' ORDER BY FileName").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+                                      Next
+                                      For Each radio In {"RadioButtonExport", "RadioButtonPrinterSel", "RadioButtonWindow", "RadioButtonPrinterDefault"}
+                                          CType(f.Controls.Find(radio, True)(0), RadioButton).PerformClick()
+                                          captions.Add(f.Controls.Find("cmdOK", True)(0).Text)
+                                      Next
+                                      Click(f, "cmdOK")
+                                      seen.Add(CStr(f.Visible))
+                                      f.Size = New Size(720, 640)
+                                      f.Close()
+                                  End Sub))
+            host.Execute_Report()
+        End Using
+
+        Assert.Null(failure)
+        Assert.Equal({"**My Reports,Agency,Finance", "Agency List", "Ledger,Budget", "FileName,Description,Comment", "Agency List", "True"}, seen)
+        Assert.Equal({"Add Report to MyReports", "rptAgencyList.rpt,rptLedger.rpt", "Remove Report from MyReports", "rptAgencyList.rpt"}, myReports)
+        Assert.Equal({"Export", "Print", "Preview", "Print"}, captions)
+        Dim printed = PrintedText()
+        Assert.Contains("Title: Ledger", printed)
+        Assert.Contains("Author: Lakeside Food Bank", printed)
+        Dim folder = IO.Path.Combine(Environment.GetEnvironmentVariable("APPDATA"), GetType(ComTest).Assembly.GetCustomAttribute(Of AssemblyCompanyAttribute)().Company, "clsReportInterface", "tester")
+        Assert.Contains("Key=""Description""", IO.File.ReadAllText(IO.Path.Combine(folder, "Reports.ugd")))
+        Assert.True(IO.File.Exists(IO.Path.Combine(folder, "Tables.ugd")) AndAlso IO.File.Exists(IO.Path.Combine(folder, "Fields.ugd")))
+        Dim reopened As Size
+        Using d As New Dialogs
+            d.OnForm("frmReport", Steps(Sub(f)
+                                      reopened = f.Size
+                                      f.Close()
+                                  End Sub))
+            host.Execute_Report()
+        End Using
+        Assert.Equal(New Size(720, 640), reopened)
     End Sub
 
     ' A COM host hands empty strings, never null ones.
@@ -79,6 +144,38 @@ Public Class ReportManagerTests
 
     Private Sub WriteReport(ByVal name As String, ByVal ParamArray lines() As String)
         IO.File.WriteAllLines(IO.Path.Combine(reports, name), lines)
+    End Sub
+
+    ' The user's steps on a form once it shows, posted to its message loop so that Dialogs' timer (which Mono does
+    ' not run again while a tick is busy) answers the message boxes they open; a failing step closes the form.
+    Private Function Steps(ByVal work As Action(Of Form)) As Action(Of Form)
+        Return Sub(f) f.BeginInvoke(New Action(Sub()
+                                                   Try
+                                                       work(f)
+                                                   Catch ex As Exception
+                                                       failure = ex
+                                                       If Not f.IsDisposed Then f.Close()
+                                                   End Try
+                                               End Sub))
+    End Function
+
+    Private Function PrintedText() As String
+        Return IO.File.ReadAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), printer & "-1.txt"))
+    End Function
+
+    Private Shared Function Descriptions(ByVal grid As UltraGrid) As String
+        Return String.Join(",", grid.Rows.Select(Function(r) r.Cells("Description").Value))
+    End Function
+
+    ' What a user's double-click on a row does: the row becomes active, then the grid's view reports the double-click.
+    Private Shared Sub DoubleClick(ByVal grid As UltraGrid, ByVal row As UltraGridRow)
+        row.Activate()
+        Dim view = CType(grid.Controls(0), DataGridView)
+        Raise(view, "OnCellDoubleClick", New DataGridViewCellEventArgs(view.CurrentCell.ColumnIndex, view.CurrentCell.RowIndex))
+    End Sub
+
+    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
     End Sub
 
     Private Shared Sub Click(ByVal f As Form, ByVal name As String)
