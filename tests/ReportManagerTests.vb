@@ -135,6 +135,67 @@ Public Class ReportManagerTests
         Assert.Equal(New Size(720, 640), reopened)
     End Sub
 
+    <Fact>
+    Public Sub OptionalSelectionIsEditedStoredAsFormulaAndRunWith()
+        SeedOptions()
+        Dim host = NewHost("", "", "Agency")
+        host.OutputDestination = IO.Path.Combine(reports, "out.txt")
+        Dim seen As New List(Of String)
+        Using d As New Dialogs
+            d.OnForm("frmReport", Steps(Sub(f)
+                                            OpenReport(f)
+                                            Dim tables = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+                                            seen.Add(String.Join(",", tables.Rows.Select(Function(r) r.Cells("Table Name").Value & "." & r.Cells("Field").Value)))
+                                            OpenField(f, "Agency Ref")
+                                            Dim values = CType(f.Controls.Find("cmbValues", True)(0), ComboBox)
+                                            seen.Add(String.Join(",", CType(f.Controls.Find("cmbOperator", True)(0), ComboBox).Items.Cast(Of Object)))
+                                            seen.Add(String.Join(",", values.Items.Cast(Of DataRowView).Select(Function(r) r("Label") & "=" & r("Value"))))
+                                            values.SelectedValue = "B2"
+                                            Click(f, "cmdAddValue")
+                                            seen.Add(Descriptions(CType(f.Controls.Find("DataGridField", True)(0), UltraGrid), "FriendlyFieldValue"))
+                                            Click(f, "cmdSaveTableSelect")
+                                            seen.Add(Descriptions(tables, "Field Selection"))
+                                            CType(f.Controls.Find("RadioButtonExport", True)(0), RadioButton).PerformClick()
+                                            Click(f, "cmdOK")
+                                            f.Close()
+                                        End Sub))
+            host.Execute_Report()
+        End Using
+
+        Assert.Null(failure)
+        Assert.Equal({"Agencies.Agency Ref,Agencies.Balance,Agencies.Gets Statements",
+                      "Does Not Equal,Equals,Greater Than,Greater Than or Equals,Less Than,Less Than or Equals",
+                      "Bread Basket=B2,Soup Kitchen=A1", "Bread Basket", "Agencies: Agency Ref is Bread Basket,,"}, seen)
+        Dim selection = db.Table("SELECT SelectSQL, FriendlySelectSQL FROM tblTableSelect").Rows.Cast(Of DataRow).Single()
+        Assert.Equal(" (({tblAgency.AgencyRef}='B2'))", selection(0))
+        Assert.Equal("Agencies: Agency Ref is Bread Basket", selection(1))
+        Dim exported = IO.File.ReadAllLines(host.OutputDestination)
+        Assert.Contains("Record selection formula" & vbTab & "{tblAgency.AgencyID} > 0 AND  (({tblAgency.AgencyRef}='B2'))", exported)
+        Assert.Contains("Comments" & vbTab & "Agencies: Agency Ref is Bread Basket", exported)
+    End Sub
+
+    Private Sub SeedOptions()
+        db.Exec("INSERT INTO tblReport VALUES (2, 'rptAgencies.rpt', 'Agency Balances', 'Agency', NULL)")
+        db.Exec("INSERT INTO tblAgency (AgencyID, AgencyRef, AgencyName, Balance) VALUES (1, 'A1', 'Soup Kitchen', 10), (2, 'B2', 'Bread Basket', -5)")
+        db.Exec("INSERT INTO tblTable VALUES (1, 'tblAgency', 'Agencies')")
+        db.Exec("INSERT INTO tblTableField VALUES (1, 1, 'AgencyRef', 'Agency Ref', 'COMBO', 0, 'Select AgencyName as Label, AgencyRef as Value from tblAgency order by AgencyName'), " &
+                "(2, 1, 'Balance', 'Balance', 'NUMBER', 1, 'Select Balance as Label, Balance as Value from tblAgency order by Balance'), " &
+                "(3, 1, 'GetStatements', 'Gets Statements', 'BOOLEAN', 0, NULL)")
+        WriteReport("rptAgencies.rpt", "Title=Agencies", "Formula={tblAgency.AgencyID} > 0", "Table=tblAgency")
+    End Sub
+
+    ' Double-clicks the report in the manager's list, which sets up its tabs.
+    Private Shared Sub OpenReport(ByVal f As Form)
+        Dim grid = CType(f.Controls.Find("DataGridReports", True)(0), UltraGrid)
+        DoubleClick(grid, grid.Rows(0))
+    End Sub
+
+    ' Double-clicks a field's row on the Options tab, which opens the selection editor.
+    Private Shared Sub OpenField(ByVal f As Form, ByVal field As String)
+        Dim grid = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+        DoubleClick(grid, grid.Rows.First(Function(r) CStr(r.Cells("Field").Value) = field))
+    End Sub
+
     ' A COM host hands empty strings, never null ones.
     Private Function NewHost(ByVal reportName As String, ByVal outputType As String, ByVal group As String, Optional ByVal application As String = "") As ComTest
         Return New ComTest With {.ConnectionString = db.ConnectionString, .UserID = "tester", .ReportLocation = reports, .CustomReportLocation = "",
@@ -163,8 +224,8 @@ Public Class ReportManagerTests
         Return IO.File.ReadAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), printer & "-1.txt"))
     End Function
 
-    Private Shared Function Descriptions(ByVal grid As UltraGrid) As String
-        Return String.Join(",", grid.Rows.Select(Function(r) r.Cells("Description").Value))
+    Private Shared Function Descriptions(ByVal grid As UltraGrid, Optional ByVal column As String = "Description") As String
+        Return String.Join(",", grid.Rows.Select(Function(r) r.Cells(column).Value))
     End Function
 
     ' What a user's double-click on a row does: the row becomes active, then the grid's view reports the double-click.
