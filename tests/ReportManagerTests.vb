@@ -174,6 +174,55 @@ Public Class ReportManagerTests
         Assert.Contains("Comments" & vbTab & "Agencies: Agency Ref is Bread Basket", exported)
     End Sub
 
+    <Fact>
+    Public Sub SelectionEditorDeletesResetsSavesAndUsesSavedSelections()
+        SeedOptions()
+        Dim seen As New List(Of String)
+        Dim selectSql = Function() String.Join("|", db.Table("SELECT tblTableSelect.FriendlyName, SelectSQL FROM tblReportUseTableSelect " &
+                                                            "JOIN tblTableSelect ON tblTableSelect.TableSelectID = tblReportUseTableSelect.TableSelectID").Rows.Cast(Of DataRow).Select(Function(r) r(0) & ":" & r(1)))
+        Using d As New Dialogs With {.Answer = Function(text) DialogResult.Yes}
+            d.OnForm("frmReport", Steps(Sub(f)
+                                            OpenReport(f)
+                                            OpenField(f, "Balance")
+                                            seen.Add(String.Join(",", CType(f.Controls.Find("cmbOperator", True)(0), ComboBox).Items.Cast(Of Object)) & "=" & f.Controls.Find("cmbOperator", True)(0).Text)
+                                            Click(f, "cmdSaveTableSelect")
+                                            OpenField(f, "Agency Ref")
+                                            Dim values = CType(f.Controls.Find("cmbValues", True)(0), ComboBox)
+                                            f.Controls.Find("cmbOperator", True)(0).Text = "Equals"
+                                            For Each v In {"A1", "B2"}
+                                                values.SelectedValue = v
+                                                Click(f, "cmdAddValue")
+                                            Next
+                                            Dim field = CType(f.Controls.Find("DataGridField", True)(0), UltraGrid)
+                                            field.Rows.First(Function(r) CStr(r.Cells("FieldValue").Value) = "A1").Selected = True
+                                            PressDelete(field)
+                                            seen.Add(selectSql())
+                                            Click(f, "cmdDeleteValue")
+                                            seen.Add(selectSql() & "/" & field.Rows.Count)
+                                            values.SelectedValue = "A1"
+                                            Click(f, "cmdAddValue")
+                                            f.Controls.Find("txtFriendlyName", True)(0).Text = "Kitchen only"
+                                            Click(f, "cmdSaveTableSelect")
+                                            seen.Add(selectSql() & "/" & Descriptions(CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid), "Table Selection"))
+                                            OpenField(f, "Agency Ref")
+                                            Click(f, "cmdClearAll")
+                                            seen.Add(selectSql() & "/" & f.Controls.Find("pnlTablestuff", True)(0).Visible)
+                                            OpenField(f, "Agency Ref")
+                                            Dim saved = CType(f.Controls.Find("cmbTableSelectSaved", True)(0), ComboBox)
+                                            saved.SelectedIndex = 0
+                                            Click(f, "cmdUseTableSelect")
+                                            seen.Add(selectSql() & "/" & f.Controls.Find("txtSelections", True)(0).Text.Replace(vbCr, "").Replace(vbLf, "|"))
+                                            f.Close()
+                                        End Sub))
+            NewHost("", "", "Agency").Execute_Report()
+        End Using
+
+        Assert.Null(failure)
+        Assert.Equal({"Between,Does Not Equal,Equals,Greater Than,Greater Than or Equals,Less Than,Less Than or Equals,Not Between=Between",
+                      ": (({tblAgency.AgencyRef}='B2'))", ":/0", "Kitchen only: (({tblAgency.AgencyRef}='A1'))/Kitchen only,Kitchen only,Kitchen only",
+                      "/False", "Kitchen only: (({tblAgency.AgencyRef}='A1'))/Optional Selections: |Agencies: Agency Ref is Soup Kitchen"}, seen)
+    End Sub
+
     Private Sub SeedOptions()
         db.Exec("INSERT INTO tblReport VALUES (2, 'rptAgencies.rpt', 'Agency Balances', 'Agency', NULL)")
         db.Exec("INSERT INTO tblAgency (AgencyID, AgencyRef, AgencyName, Balance) VALUES (1, 'A1', 'Soup Kitchen', 10), (2, 'B2', 'Bread Basket', -5)")
@@ -233,6 +282,10 @@ Public Class ReportManagerTests
         row.Activate()
         Dim view = CType(grid.Controls(0), DataGridView)
         Raise(view, "OnCellDoubleClick", New DataGridViewCellEventArgs(view.CurrentCell.ColumnIndex, view.CurrentCell.RowIndex))
+    End Sub
+
+    Private Shared Sub PressDelete(ByVal grid As UltraGrid)
+        Raise(CType(grid.Controls(0), DataGridView), "OnKeyDown", New KeyEventArgs(Keys.Delete))
     End Sub
 
     Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)

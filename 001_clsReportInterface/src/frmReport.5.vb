@@ -55,7 +55,7 @@ Partial Public Class frmReport : Inherits System.Windows.Forms.Form
         Dim dsValueList2 As DataSet
         Select Case FieldInfo.Item("FieldType").ToString.ToUpper
             Case "COMBO", "NUMBER", "NUMERIC"
-                dsFieldValue.Clear()
+                dsFieldValue.Reset()
                 Get_Dataset(dsFieldValue, FieldInfo.Item("SelectSQL"), Report_Info)
 
                 'Load up the second combo in case of a range
