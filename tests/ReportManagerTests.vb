@@ -73,6 +73,33 @@ Public Class ReportManagerTests
     End Sub
 
     <Fact>
+    Public Sub SetupTabAddsTheReportsMissingParametersAndRefusesLettersInNumbers()
+        db.Exec("INSERT INTO tblReport VALUES (1, 'rptParams.rpt', 'Parameter Report', 'Agency', NULL)")
+        db.Exec("INSERT INTO tblReportDet VALUES (1, 'PARAM1', 'NUMBER', 'Minimum', '?Minimum', NULL, NULL)")
+        WriteReport("rptParams.rpt", "Title=Parameters", "Parameter=Minimum|NumberParameter|Minimum", "Parameter=Region|StringParameter|Which region")
+        Dim seen As New List(Of String)
+        Using d As New Dialogs
+            d.OnForm("frmReport", Steps(Sub(f)
+                                            Dim setup = f.Controls.Find("TabSetup", True)(0)
+                                            Dim number = setup.Controls.Find("PARAM1Value", True)(0)
+                                            For Each key In "7x"
+                                                Dim e As New KeyPressEventArgs(key)
+                                                Raise(number, "OnKeyPress", e)
+                                                seen.Add(key & "=" & e.Handled)
+                                            Next
+                                            seen.Add(String.Join(",", From i In {1, 2} Select setup.Controls.Find("PARAM" & i & "Value", True).Length & ":" &
+                                                                      String.Join("", setup.Controls.Find("PARAM" & i & "Label", True).Select(Function(c) c.Text))))
+                                            f.Close()
+                                        End Sub))
+            NewHost("rptParams.rpt", "Preview", "Agency").Execute_Report()
+        End Using
+
+        Assert.Null(failure)
+        Assert.Equal({"7=False", "x=True", "1:Minimum,1:Which region"}, seen)
+        Assert.Equal({"PARAM2", "TEXT", "Which region", "?Region"}, db.Table("SELECT SortSelect, DataType, DisplayName, FieldName FROM tblReportDet WHERE ReportID = 1 AND SortSelect = 'PARAM2'").Rows(0).ItemArray.Select(Function(v) CStr(v)))
+    End Sub
+
+    <Fact>
     Public Sub ManagerListsShownGroupsKeepsMyReportsSwitchesOutputRunsAndRemembersItsLayout()
         db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Lakeside Food Bank')")
         db.Exec("INSERT INTO tblReportGroup VALUES ('Agency', 1), ('Finance', 1), ('Hidden', 0), ('INTERNAL', 1)")
@@ -221,6 +248,95 @@ Public Class ReportManagerTests
         Assert.Equal({"Between,Does Not Equal,Equals,Greater Than,Greater Than or Equals,Less Than,Less Than or Equals,Not Between=Between",
                       ": (({tblAgency.AgencyRef}='B2'))", ":/0", "Kitchen only: (({tblAgency.AgencyRef}='A1'))/Kitchen only,Kitchen only,Kitchen only",
                       "/False", "Kitchen only: (({tblAgency.AgencyRef}='A1'))/Optional Selections: |Agencies: Agency Ref is Soup Kitchen"}, seen)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteKeyOnTheTablesGridClearsWhatClearOptionsNames()
+        SeedOptions()
+        Dim seen As New List(Of String), choice As String = ""
+        Dim selections = Function() String.Join("|", db.Table("SELECT TableSelectID FROM tblReportUseTableSelect").Rows.Cast(Of DataRow).Select(Function(r) r(0))) & "/" &
+                                    String.Join("|", db.Table("SELECT FieldID, SelectSQL FROM tblTableSelectField ORDER BY FieldID").Rows.Cast(Of DataRow).Select(Function(r) r(0) & r(1))) & "/" &
+                                    CStr(db.Table("SELECT SelectSQL FROM tblTableSelect").Rows(0)(0))
+        Using d As New Dialogs
+            d.OnForm("frmClearOptions", Sub(c)
+                                            Dim combo = CType(c.Controls.Find("cmbClearType", True)(0), ComboBox)
+                                            seen.Add(String.Join(",", combo.Items.Cast(Of Object)) & "=" & combo.Text)
+                                            combo.Text = choice
+                                            Click(c, If(choice = "Cancel", "Cancel_Button", "OK_Button"))
+                                        End Sub)
+            d.OnForm("frmReport", Steps(Sub(f)
+                                            OpenReport(f)
+                                            For Each field In {"Agency Ref", "Balance"}
+                                                OpenField(f, field)
+                                                f.Controls.Find("cmbOperator", True)(0).Text = "Equals"
+                                                CType(f.Controls.Find("cmbValues", True)(0), ComboBox).SelectedIndex = 1
+                                                Click(f, "cmdAddValue")
+                                                Click(f, "cmdSaveTableSelect")
+                                            Next
+                                            Dim tables = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+                                            seen.Add(selections())
+                                            For Each choice In {"Cancel", "Agency Ref (Field)", "Agencies(Table)"}
+                                                tables.Rows.First(Function(r) CStr(r.Cells("Field").Value) = "Agency Ref").Activate()
+                                                PressDelete(tables)
+                                                seen.Add(selections())
+                                            Next
+                                            f.Close()
+                                        End Sub))
+            NewHost("", "", "Agency").Execute_Report()
+        End Using
+
+        Assert.Null(failure)
+        Dim offered = "Agency Ref (Field),Agencies(Table),All optional selections=Agency Ref (Field)"
+        Assert.Equal({"1/1({tblAgency.AgencyRef}='A1')|2({tblAgency.Balance}=10)/ (({tblAgency.AgencyRef}='A1')) AND  (({tblAgency.Balance}=10))",
+                      offered, "1/1({tblAgency.AgencyRef}='A1')|2({tblAgency.Balance}=10)/ (({tblAgency.AgencyRef}='A1')) AND  (({tblAgency.Balance}=10))",
+                      offered, "1/2({tblAgency.Balance}=10)/ (({tblAgency.Balance}=10))",
+                      offered, "/2({tblAgency.Balance}=10)/ (({tblAgency.Balance}=10))"}, seen)
+    End Sub
+
+    <Fact>
+    Public Sub SavedOptionSetIsSavedOnOkPutBackByUseAndMarkedDeleted()
+        SeedOptions()
+        Dim host = NewHost("", "", "Agency")
+        host.OutputDestination = IO.Path.Combine(reports, "out.txt")
+        Dim seen As New List(Of String)
+        Dim links = Function() String.Join("|", db.Table("SELECT TableSelectID FROM tblReportUseTableSelect").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+        Using d As New Dialogs With {.Answer = Function(text) DialogResult.Yes}
+            d.OnForm("frmClearOptions", Sub(c)
+                                            c.Controls.Find("cmbClearType", True)(0).Text = "All optional selections"
+                                            Click(c, "OK_Button")
+                                        End Sub)
+            d.OnForm("frmReport", Steps(Sub(f)
+                                            OpenReport(f)
+                                            OpenField(f, "Agency Ref")
+                                            CType(f.Controls.Find("cmbValues", True)(0), ComboBox).SelectedValue = "A1"
+                                            Click(f, "cmdAddValue")
+                                            Click(f, "cmdSaveTableSelect")
+                                            f.Controls.Find("txtReportUseFriendlyName", True)(0).Text = "Kitchen set"
+                                            CType(f.Controls.Find("RadioButtonExport", True)(0), RadioButton).PerformClick()
+                                            Click(f, "cmdOK")
+                                            Dim sets = CType(f.Controls.Find("cmbSavedOptionalParams", True)(0), ComboBox)
+                                            seen.Add(String.Join(",", sets.Items.Cast(Of DataRowView).Select(Function(r) r("FriendlyName"))) & "/" & links())
+                                            Dim tables = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+                                            tables.Rows(0).Activate()
+                                            PressDelete(tables)
+                                            seen.Add(links() & "/" & f.Controls.Find("txtSelections", True)(0).Text)
+                                            sets.SelectedIndex = 0
+                                            Click(f, "cmdUseSavedParams")
+                                            seen.Add(links() & "/" & f.Controls.Find("txtReportUseFriendlyName", True)(0).Text & "/" & Descriptions(tables, "Field Selection"))
+                                            Click(f, "cmdDeleteReportOptionalSelect")
+                                            seen.Add(CStr(f.Controls.Find("pnlReportSelectionsUse", True)(0).Visible))
+                                            f.Close()
+                                        End Sub))
+            host.Execute_Report()
+        End Using
+
+        Assert.Null(failure)
+        Assert.Equal({"Kitchen set/1", "/", "1/Kitchen set/Agencies: Agency Ref is Soup Kitchen,,", "False"}, seen)
+        Dim saved = db.Table("SELECT ReportID, UserID, MachineName, FriendlyName, TableSelectID FROM tblReportOptions " &
+                             "JOIN tblReportOptionsDet ON tblReportOptionsDet.ReportOptionsID = tblReportOptions.ReportOptionsID").Rows.Cast(Of DataRow).Single()
+        Assert.Equal({"2", "tester", machine, "1"}, {saved(0), saved(1), saved(2), saved(4)}.Select(Function(v) CStr(v)))
+        Assert.StartsWith("***", CStr(saved(3)))
+        Assert.True(IO.File.Exists(host.OutputDestination))
     End Sub
 
     Private Sub SeedOptions()
