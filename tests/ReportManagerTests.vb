@@ -36,19 +36,19 @@ Public Class ReportManagerTests
 
         Using d As New Dialogs
             d.OnForm("frmReport", Steps(Sub(f)
-                                      Dim setup = CType(f.Controls.Find("TabSetup", True)(0), TabPage)
-                                      For i = 1 To 6
-                                          Dim c = setup.Controls.Find("PARAM" & i & "Value", True).Single()
-                                          shown.Add(c.GetType().Name & ":" & If(TypeOf c Is CheckBox, CStr(CType(c, CheckBox).Checked),
-                                                    If(TypeOf c Is DateTimePicker, CType(c, DateTimePicker).Value.ToString("yyyy-MM-dd"), c.Text)) &
-                                                    If(TypeOf c Is ComboBox, "[" & String.Join(",", CType(c, ComboBox).Items.Cast(Of Object)) & "]", ""))
-                                      Next
-                                      CType(setup.Controls.Find("PARAM2Value", True)(0), CheckBox).Checked = False
-                                      setup.Controls.Find("PARAM3Value", True)(0).Text = "40"
-                                      setup.Controls.Find("PARAM4Value", True)(0).Text = "West"
-                                      setup.Controls.Find("PARAM6Value", True)(0).Text = "weekly"
-                                      Click(f, "cmdOK")
-                                  End Sub))
+                                            Dim setup = Find(Of TabPage)(f, "TabSetup")
+                                            For i = 1 To 6
+                                                Dim c = setup.Controls.Find("PARAM" & i & "Value", True).Single()
+                                                shown.Add(c.GetType().Name & ":" & If(TypeOf c Is CheckBox, CStr(CType(c, CheckBox).Checked),
+                                                          If(TypeOf c Is DateTimePicker, CType(c, DateTimePicker).Value.ToString("yyyy-MM-dd"), c.Text)) &
+                                                          If(TypeOf c Is ComboBox, "[" & String.Join(",", CType(c, ComboBox).Items.Cast(Of Object)) & "]", ""))
+                                            Next
+                                            Find(Of CheckBox)(setup, "PARAM2Value").Checked = False
+                                            Find(Of Control)(setup, "PARAM3Value").Text = "40"
+                                            Find(Of Control)(setup, "PARAM4Value").Text = "West"
+                                            Find(Of Control)(setup, "PARAM6Value").Text = "weekly"
+                                            Click(f, "cmdOK")
+                                        End Sub))
             host.Execute_Report()
         End Using
 
@@ -80,8 +80,8 @@ Public Class ReportManagerTests
         Dim seen As New List(Of String)
         Using d As New Dialogs
             d.OnForm("frmReport", Steps(Sub(f)
-                                            Dim setup = f.Controls.Find("TabSetup", True)(0)
-                                            Dim number = setup.Controls.Find("PARAM1Value", True)(0)
+                                            Dim setup = Find(Of Control)(f, "TabSetup")
+                                            Dim number = Find(Of Control)(setup, "PARAM1Value")
                                             For Each key In "7x"
                                                 Dim e As New KeyPressEventArgs(key)
                                                 Raise(number, "OnKeyPress", e)
@@ -113,31 +113,31 @@ Public Class ReportManagerTests
         Dim seen As New List(Of String), myReports As New List(Of String), captions As New List(Of String)
         Using d As New Dialogs
             d.OnForm("frmReport", Steps(Sub(f)
-                                      Dim combo = CType(f.Controls.Find("cmbReports", True)(0), ComboBox)
-                                      Dim grid = CType(f.Controls.Find("DataGridReports", True)(0), UltraGrid)
-                                      seen.Add(String.Join(",", combo.Items.Cast(Of DataRowView).Select(Function(r) r("ReportGroup"))))
-                                      seen.Add(Descriptions(grid))
-                                      combo.SelectedValue = "Finance"
-                                      seen.Add(Descriptions(grid))
-                                      seen.Add(String.Join(",", grid.DisplayLayout.Bands(0).Columns.Where(Function(c) Not c.Hidden).Select(Function(c) c.Key)))
-                                      Click(f, "cmdShowMyReports")
-                                      seen.Add(Descriptions(grid))
-                                      combo.SelectedValue = "Finance"
-                                      DoubleClick(grid, grid.Rows(0))
-                                      For i = 1 To 2
-                                          myReports.Add(f.Controls.Find("cmdMyReports", True)(0).Text)
-                                          Click(f, "cmdMyReports")
-                                          myReports.Add(String.Join(",", db.Table("SELECT FileName FROM tblMyReports WHERE UserName = 'tester' ORDER BY FileName").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
-                                      Next
-                                      For Each radio In {"RadioButtonExport", "RadioButtonPrinterSel", "RadioButtonWindow", "RadioButtonPrinterDefault"}
-                                          CType(f.Controls.Find(radio, True)(0), RadioButton).PerformClick()
-                                          captions.Add(f.Controls.Find("cmdOK", True)(0).Text)
-                                      Next
-                                      Click(f, "cmdOK")
-                                      seen.Add(CStr(f.Visible))
-                                      f.Size = New Size(720, 640)
-                                      f.Close()
-                                  End Sub))
+                                            Dim combo = Find(Of ComboBox)(f, "cmbReports")
+                                            Dim grid = Find(Of UltraGrid)(f, "DataGridReports")
+                                            seen.Add(String.Join(",", combo.Items.Cast(Of DataRowView).Select(Function(r) r("ReportGroup"))))
+                                            seen.Add(Descriptions(grid))
+                                            combo.SelectedValue = "Finance"
+                                            seen.Add(Descriptions(grid))
+                                            seen.Add(String.Join(",", grid.DisplayLayout.Bands(0).Columns.Where(Function(c) Not c.Hidden).Select(Function(c) c.Key)))
+                                            Click(f, "cmdShowMyReports")
+                                            seen.Add(Descriptions(grid))
+                                            combo.SelectedValue = "Finance"
+                                            DoubleClick(grid, grid.Rows(0))
+                                            For i = 1 To 2
+                                                myReports.Add(Find(Of Control)(f, "cmdMyReports").Text)
+                                                Click(f, "cmdMyReports")
+                                                myReports.Add(String.Join(",", db.Table("SELECT FileName FROM tblMyReports WHERE UserName = 'tester' ORDER BY FileName").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+                                            Next
+                                            For Each radio In {"RadioButtonExport", "RadioButtonPrinterSel", "RadioButtonWindow", "RadioButtonPrinterDefault"}
+                                                Find(Of RadioButton)(f, radio).PerformClick()
+                                                captions.Add(Find(Of Control)(f, "cmdOK").Text)
+                                            Next
+                                            Click(f, "cmdOK")
+                                            seen.Add(CStr(f.Visible))
+                                            f.Size = New Size(720, 640)
+                                            f.Close()
+                                        End Sub))
             host.Execute_Report()
         End Using
 
@@ -154,9 +154,9 @@ Public Class ReportManagerTests
         Dim reopened As Size
         Using d As New Dialogs
             d.OnForm("frmReport", Steps(Sub(f)
-                                      reopened = f.Size
-                                      f.Close()
-                                  End Sub))
+                                            reopened = f.Size
+                                            f.Close()
+                                        End Sub))
             host.Execute_Report()
         End Using
         Assert.Equal(New Size(720, 640), reopened)
@@ -171,18 +171,18 @@ Public Class ReportManagerTests
         Using d As New Dialogs
             d.OnForm("frmReport", Steps(Sub(f)
                                             OpenReport(f)
-                                            Dim tables = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+                                            Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
                                             seen.Add(String.Join(",", tables.Rows.Select(Function(r) r.Cells("Table Name").Value & "." & r.Cells("Field").Value)))
                                             OpenField(f, "Agency Ref")
-                                            Dim values = CType(f.Controls.Find("cmbValues", True)(0), ComboBox)
-                                            seen.Add(String.Join(",", CType(f.Controls.Find("cmbOperator", True)(0), ComboBox).Items.Cast(Of Object)))
+                                            Dim values = Find(Of ComboBox)(f, "cmbValues")
+                                            seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)))
                                             seen.Add(String.Join(",", values.Items.Cast(Of DataRowView).Select(Function(r) r("Label") & "=" & r("Value"))))
                                             values.SelectedValue = "B2"
                                             Click(f, "cmdAddValue")
-                                            seen.Add(Descriptions(CType(f.Controls.Find("DataGridField", True)(0), UltraGrid), "FriendlyFieldValue"))
+                                            seen.Add(Descriptions(Find(Of UltraGrid)(f, "DataGridField"), "FriendlyFieldValue"))
                                             Click(f, "cmdSaveTableSelect")
                                             seen.Add(Descriptions(tables, "Field Selection"))
-                                            CType(f.Controls.Find("RadioButtonExport", True)(0), RadioButton).PerformClick()
+                                            Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
                                             Click(f, "cmdOK")
                                             f.Close()
                                         End Sub))
@@ -211,16 +211,16 @@ Public Class ReportManagerTests
             d.OnForm("frmReport", Steps(Sub(f)
                                             OpenReport(f)
                                             OpenField(f, "Balance")
-                                            seen.Add(String.Join(",", CType(f.Controls.Find("cmbOperator", True)(0), ComboBox).Items.Cast(Of Object)) & "=" & f.Controls.Find("cmbOperator", True)(0).Text)
+                                            seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)) & "=" & Find(Of Control)(f, "cmbOperator").Text)
                                             Click(f, "cmdSaveTableSelect")
                                             OpenField(f, "Agency Ref")
-                                            Dim values = CType(f.Controls.Find("cmbValues", True)(0), ComboBox)
-                                            f.Controls.Find("cmbOperator", True)(0).Text = "Equals"
+                                            Dim values = Find(Of ComboBox)(f, "cmbValues")
+                                            Find(Of Control)(f, "cmbOperator").Text = "Equals"
                                             For Each v In {"A1", "B2"}
                                                 values.SelectedValue = v
                                                 Click(f, "cmdAddValue")
                                             Next
-                                            Dim field = CType(f.Controls.Find("DataGridField", True)(0), UltraGrid)
+                                            Dim field = Find(Of UltraGrid)(f, "DataGridField")
                                             field.Rows.First(Function(r) CStr(r.Cells("FieldValue").Value) = "A1").Selected = True
                                             PressDelete(field)
                                             seen.Add(selectSql())
@@ -228,17 +228,17 @@ Public Class ReportManagerTests
                                             seen.Add(selectSql() & "/" & field.Rows.Count)
                                             values.SelectedValue = "A1"
                                             Click(f, "cmdAddValue")
-                                            f.Controls.Find("txtFriendlyName", True)(0).Text = "Kitchen only"
+                                            Find(Of Control)(f, "txtFriendlyName").Text = "Kitchen only"
                                             Click(f, "cmdSaveTableSelect")
-                                            seen.Add(selectSql() & "/" & Descriptions(CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid), "Table Selection"))
+                                            seen.Add(selectSql() & "/" & Descriptions(Find(Of UltraGrid)(f, "DataGridTables"), "Table Selection"))
                                             OpenField(f, "Agency Ref")
                                             Click(f, "cmdClearAll")
-                                            seen.Add(selectSql() & "/" & f.Controls.Find("pnlTablestuff", True)(0).Visible)
+                                            seen.Add(selectSql() & "/" & Find(Of Control)(f, "pnlTablestuff").Visible)
                                             OpenField(f, "Agency Ref")
-                                            Dim saved = CType(f.Controls.Find("cmbTableSelectSaved", True)(0), ComboBox)
+                                            Dim saved = Find(Of ComboBox)(f, "cmbTableSelectSaved")
                                             saved.SelectedIndex = 0
                                             Click(f, "cmdUseTableSelect")
-                                            seen.Add(selectSql() & "/" & f.Controls.Find("txtSelections", True)(0).Text.Replace(vbCr, "").Replace(vbLf, "|"))
+                                            seen.Add(selectSql() & "/" & Find(Of Control)(f, "txtSelections").Text.Replace(vbCr, "").Replace(vbLf, "|"))
                                             f.Close()
                                         End Sub))
             NewHost("", "", "Agency").Execute_Report()
@@ -259,7 +259,7 @@ Public Class ReportManagerTests
                                     CStr(db.Table("SELECT SelectSQL FROM tblTableSelect").Rows(0)(0))
         Using d As New Dialogs
             d.OnForm("frmClearOptions", Sub(c)
-                                            Dim combo = CType(c.Controls.Find("cmbClearType", True)(0), ComboBox)
+                                            Dim combo = Find(Of ComboBox)(c, "cmbClearType")
                                             seen.Add(String.Join(",", combo.Items.Cast(Of Object)) & "=" & combo.Text)
                                             combo.Text = choice
                                             Click(c, If(choice = "Cancel", "Cancel_Button", "OK_Button"))
@@ -268,12 +268,12 @@ Public Class ReportManagerTests
                                             OpenReport(f)
                                             For Each field In {"Agency Ref", "Balance"}
                                                 OpenField(f, field)
-                                                f.Controls.Find("cmbOperator", True)(0).Text = "Equals"
-                                                CType(f.Controls.Find("cmbValues", True)(0), ComboBox).SelectedIndex = 1
+                                                Find(Of Control)(f, "cmbOperator").Text = "Equals"
+                                                Find(Of ComboBox)(f, "cmbValues").SelectedIndex = 1
                                                 Click(f, "cmdAddValue")
                                                 Click(f, "cmdSaveTableSelect")
                                             Next
-                                            Dim tables = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+                                            Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
                                             seen.Add(selections())
                                             For Each choice In {"Cancel", "Agency Ref (Field)", "Agencies(Table)"}
                                                 tables.Rows.First(Function(r) CStr(r.Cells("Field").Value) = "Agency Ref").Activate()
@@ -302,29 +302,29 @@ Public Class ReportManagerTests
         Dim links = Function() String.Join("|", db.Table("SELECT TableSelectID FROM tblReportUseTableSelect").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
         Using d As New Dialogs With {.Answer = Function(text) DialogResult.Yes}
             d.OnForm("frmClearOptions", Sub(c)
-                                            c.Controls.Find("cmbClearType", True)(0).Text = "All optional selections"
+                                            Find(Of Control)(c, "cmbClearType").Text = "All optional selections"
                                             Click(c, "OK_Button")
                                         End Sub)
             d.OnForm("frmReport", Steps(Sub(f)
                                             OpenReport(f)
                                             OpenField(f, "Agency Ref")
-                                            CType(f.Controls.Find("cmbValues", True)(0), ComboBox).SelectedValue = "A1"
+                                            Find(Of ComboBox)(f, "cmbValues").SelectedValue = "A1"
                                             Click(f, "cmdAddValue")
                                             Click(f, "cmdSaveTableSelect")
-                                            f.Controls.Find("txtReportUseFriendlyName", True)(0).Text = "Kitchen set"
-                                            CType(f.Controls.Find("RadioButtonExport", True)(0), RadioButton).PerformClick()
+                                            Find(Of Control)(f, "txtReportUseFriendlyName").Text = "Kitchen set"
+                                            Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
                                             Click(f, "cmdOK")
-                                            Dim sets = CType(f.Controls.Find("cmbSavedOptionalParams", True)(0), ComboBox)
+                                            Dim sets = Find(Of ComboBox)(f, "cmbSavedOptionalParams")
                                             seen.Add(String.Join(",", sets.Items.Cast(Of DataRowView).Select(Function(r) r("FriendlyName"))) & "/" & links())
-                                            Dim tables = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+                                            Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
                                             tables.Rows(0).Activate()
                                             PressDelete(tables)
-                                            seen.Add(links() & "/" & f.Controls.Find("txtSelections", True)(0).Text)
+                                            seen.Add(links() & "/" & Find(Of Control)(f, "txtSelections").Text)
                                             sets.SelectedIndex = 0
                                             Click(f, "cmdUseSavedParams")
-                                            seen.Add(links() & "/" & f.Controls.Find("txtReportUseFriendlyName", True)(0).Text & "/" & Descriptions(tables, "Field Selection"))
+                                            seen.Add(links() & "/" & Find(Of Control)(f, "txtReportUseFriendlyName").Text & "/" & Descriptions(tables, "Field Selection"))
                                             Click(f, "cmdDeleteReportOptionalSelect")
-                                            seen.Add(CStr(f.Controls.Find("pnlReportSelectionsUse", True)(0).Visible))
+                                            seen.Add(CStr(Find(Of Control)(f, "pnlReportSelectionsUse").Visible))
                                             f.Close()
                                         End Sub))
             host.Execute_Report()
@@ -351,13 +351,13 @@ Public Class ReportManagerTests
 
     ' Double-clicks the report in the manager's list, which sets up its tabs.
     Private Shared Sub OpenReport(ByVal f As Form)
-        Dim grid = CType(f.Controls.Find("DataGridReports", True)(0), UltraGrid)
+        Dim grid = Find(Of UltraGrid)(f, "DataGridReports")
         DoubleClick(grid, grid.Rows(0))
     End Sub
 
     ' Double-clicks a field's row on the Options tab, which opens the selection editor.
     Private Shared Sub OpenField(ByVal f As Form, ByVal field As String)
-        Dim grid = CType(f.Controls.Find("DataGridTables", True)(0), UltraGrid)
+        Dim grid = Find(Of UltraGrid)(f, "DataGridTables")
         DoubleClick(grid, grid.Rows.First(Function(r) CStr(r.Cells("Field").Value) = field))
     End Sub
 
@@ -409,6 +409,10 @@ Public Class ReportManagerTests
     End Sub
 
     Private Shared Sub Click(ByVal f As Form, ByVal name As String)
-        CType(f.Controls.Find(name, True)(0), Button).PerformClick()
+        Find(Of Button)(f, name).PerformClick()
     End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return CType(parent.Controls.Find(name, True)(0), T)
+    End Function
 End Class
