@@ -678,7 +678,7 @@ Public Class InteropUserControl
             If strGridName = "Replenish" Then
                 UltraGrid1.Refresh()
 
-                rowSelected = UltraGrid1.GetRow(1)
+                rowSelected = UltraGrid1.GetRow(0)
                 Do
                     rowSelected.Cells("ExtraColumn").Value = False
                     If rowSelected.Cells("Selected").Value = "Y" Then
@@ -1450,16 +1450,16 @@ Err_Executed:
         Static strLastSearchString As String
         Dim dblClickArgs As DoubleClickRowEventArgs
         On Error Resume Next
-        If e.KeyValue = Keys.A And e.Control = True Then
+        If e.KeyCode = Keys.A And e.Control = True Then
             UltraGrid1.Selected.Rows.AddRange(UltraGrid1.Rows.All)
         End If
 
-        If e.KeyValue = Keys.F10 And e.Shift = True Then
+        If e.KeyCode = Keys.F10 And e.Shift = True Then
             intPassingID = UltraGrid1.ActiveRow.Cells(strColumnID).Value
             Exit Sub
         End If
 
-        If e.KeyValue = Keys.F And e.Control = True Then
+        If e.KeyCode = Keys.F And e.Control = True Then
 
             ' The dialog is pre-filled with the last term. An empty answer, which Cancel also
             ' gives, ends the search.

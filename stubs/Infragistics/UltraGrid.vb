@@ -342,13 +342,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 EnableHeadersVisualStyles = False
             End Sub
 
-            ' Enter stays on the active row and reaches KeyDown, as in the grid.
+            ' Enter stays on the active row and reaches KeyDown, and Ctrl+A selects nothing by itself, as in the grid.
             Protected Overrides Function ProcessDialogKey(keyData As Keys) As Boolean
                 Return (keyData And Keys.KeyCode) <> Keys.Enter AndAlso MyBase.ProcessDialogKey(keyData)
             End Function
 
             Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean
-                Return e.KeyCode <> Keys.Enter AndAlso MyBase.ProcessDataGridViewKey(e)
+                Return e.KeyCode <> Keys.Enter AndAlso e.KeyData <> (Keys.Control Or Keys.A) AndAlso MyBase.ProcessDataGridViewKey(e)
             End Function
         End Class
     End Class
