@@ -20,11 +20,6 @@ Public Class GridJobsTests
     Private view As DataGridView
 
     ' xunit runs a shadow copy of the assemblies; Mono looks for the Kernel32 stand-in beside that copy.
-    Shared Sub New()
-        Dim copy = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(InteropUserControl).Assembly.Location), "libKernel32.so")
-        If Not IO.File.Exists(copy) Then IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "libKernel32.so"), copy)
-    End Sub
-
     Public Sub New()
         db.Exec("INSERT INTO tblFoodBank (Name, CreditApplyPrompt) VALUES ('Food Bank', 1)")
         db.Exec("INSERT INTO tblAgency VALUES (5, 'N', 'Oak Pantry', 12.5, 0, 0), (8, 'S', 'Bread Bank', 40.25, 0, 0), " &
