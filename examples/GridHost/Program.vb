@@ -23,6 +23,10 @@ Module Program
         AddHandler grid.SendRecordCount, Sub(count) Report("SendRecordCount", count)
         AddHandler grid.Click, Sub() Report("Click")
         AddHandler grid.DblClick, Sub() Report("DblClick")
+        ' A COM host hands over empty strings, never Nothing.
+        For Each p As Reflection.PropertyInfo In grid.GetType().GetProperties()
+            If p.Name.StartsWith("pass") AndAlso p.PropertyType Is GetType(String) AndAlso p.CanWrite Then p.SetValue(grid, "", Nothing)
+        Next
         For Each pair In settings
             Select Case pair.Key.ToLower
                 Case "connectsys" : SaveSetting("NFBSDataServer", "Settings", "SYSDBPath", pair.Value)
