@@ -304,6 +304,7 @@ Partial Public Class ComTest
                                 MsgBox("We don't have a valid statement reports set! Please contact LANVERO!")
                                 Exit Sub
                             End If
+                            Load_The_Report(objReportData)
                             ' The statements dialog always ends the method, so autorun and
                             ' skip_delete are never reached on this route.
                             With f
