@@ -53,6 +53,44 @@ Public Class ReportArchiveTests
         Return db.Table("SELECT * FROM tblWebDocument ORDER BY EntityID")
     End Function
 
+    ' Product 500 in warehouse 1: log 100 received before January 2024, 101 inside, 102 after; orders 12, 10
+    ' and 11 picked up before, inside and after it; one damage adjustment of -1 inside; 25 units left unpicked.
+    Private Sub AddInventory()
+        db.Exec("INSERT INTO tblProductCat VALUES (1, 0)")
+        db.Exec("INSERT INTO tblLog VALUES (100, 'L100', 1, 1, 'Receipt'), (101, 'L101', 1, 1, 'Receipt'), (102, 'L102', 1, 1, 'Receipt')")
+        db.Exec("INSERT INTO tblLogDet VALUES (100, 500, 1, '2023-12-01 08:00:00', 10, 10, 120, 12, 3, 0), " &
+                "(101, 500, 1, '2024-01-10 08:00:00', 20, 20, 240, 12, 3, 0), (102, 500, 1, '2024-02-05 08:00:00', 5, 5, 60, 12, 3, 0)")
+        db.Exec("INSERT INTO tblLogAdjust VALUES (1, 101, 1, 500, 1, '2024-01-12 00:00:00', -1, -12, 'DMG')")
+        db.Exec("INSERT INTO tblOrder (OrderID, OrderRef, AgencyID, WarehouseID, PickedUp, PickupDate, ConfirmedDate) VALUES " &
+                "(10, 'O10', 1, 1, 1, '2024-01-15 10:00:00', '2024-01-15 10:00:00'), (11, 'O11', 1, 1, 1, '2024-02-01 09:00:00', '2024-02-01 09:00:00'), " &
+                "(12, 'O12', 1, 1, 1, '2023-12-20 09:00:00', '2023-12-20 09:00:00')")
+        db.Exec("INSERT INTO tblOrderDet VALUES (1000, 10, 500), (1001, 11, 500), (1002, 12, 500)")
+        db.Exec("INSERT INTO tblLogDetDet VALUES (100, 500, 1, 0, 3, 12, NULL), (101, 500, 1, 0, 17, 12, NULL), (102, 500, 1, 0, 5, 12, NULL), " &
+                "(100, 500, 1, 1000, 3, 12, '2024-01-15 10:00:00'), (101, 500, 1, 1001, 2, 12, '2024-02-01 09:00:00'), (100, 500, 1, 1002, 4, 12, '2023-12-20 09:00:00')")
+    End Sub
+
+    ' Runs a Daldatec report for January 2024 to the printer named after the user, answering No to the
+    ' work-file notice; returns the printout.
+    Private Function RunDaldatec(ByVal dialogs As Dialogs, ByVal fileName As String, Optional ByVal extra As String = "") As String
+        If Not db.Table("SELECT 1 FROM tblReport WHERE FileName = ?", fileName).Rows.Count > 0 Then AddReport(fileName, fileName, "Table=tblInventoryReports")
+        dialogs.Answer = Function(text) DialogResult.No
+        Dim report As ComTest = NewReport(fileName, "Print No Dialog")
+        report.Application = "Daldatec"
+        report.OutputDestination = user
+        report.Copies = 1
+        report.Parameters = "Beg Date=01/01/2024" & Chr(255) & "End Date=01/31/2024" & extra
+        Dim printed As String = IO.Directory.CreateDirectory(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR")).FullName
+        printed = IO.Path.Combine(printed, user & "-" & (IO.Directory.GetFiles(printed, user & "-*.txt").Length + 1) & ".txt")
+        report.Execute_Report()
+        Return IO.File.ReadAllText(printed)
+    End Function
+
+    ' This user's work-file rows of the report, as "a|b|…" texts in ordinal order.
+    Private Function WorkRows(ByVal columns As String, ByVal fileName As String) As String()
+        Return db.Table("SELECT " & columns & " FROM tblInventoryReports WHERE UserName = ? AND RecordDescription = ?", user, fileName).
+            Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).OrderBy(Function(t) t, StringComparer.Ordinal).ToArray()
+    End Function
+
     Private Function PdfText(ByVal data As Byte()) As String
         Return Text.Encoding.GetEncoding(28591).GetString(data)
     End Function
@@ -143,5 +181,55 @@ Public Class ReportArchiveTests
         End Using
         Assert.Equal({"Credit Memo/Agency", "Order Hard Copy/Agency", "PO/Donor", "PreReceipt/Donor"},
                      db.Table("SELECT WebDocumentType || '/' || EntityType FROM tblWebDocument ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+    End Sub
+    <Fact>
+    Public Sub ArWorkFileSplitsOrdersAroundThePeriodAndTheNoticeStaysHiddenAfterNo()
+        Const file As String = "rptARStatementsByTransaction.rpt"
+        db.Exec("INSERT INTO tblAgency VALUES (1, 'A1', 'One', 500, 1, 0)")
+        db.Exec("INSERT INTO tblOrder VALUES (10, 'O10', 1, 1, 1, '2024-01-15 10:00:00', '2024-01-15 10:00:00', 40, 100, 5), " &
+                "(11, 'O11', 1, 1, 1, '2024-02-01 09:00:00', '2024-02-01 09:00:00', 80, 0, 0), " &
+                "(12, 'O12', 1, 1, 1, '2023-12-20 09:00:00', '2024-01-03 12:00:00', 10, 0, 0), " &
+                "(13, 'O13', 1, 1, 1, '2023-12-10 09:00:00', '2023-12-10 09:00:00', 7, 0, 0)")
+        db.Exec("INSERT INTO tblOrderDetGrant VALUES (10, 5, 'Service Fee', 20)")
+        db.Exec("INSERT INTO tblOrderPayments VALUES (10, '2024-01-20 00:00:00', 'CK1', 60), (11, '2024-02-02 00:00:00', 'CK2', 30)")
+        Dim expected As String() = {"**EndingBalance|||500", "**Orders|11|0|0", "**Orders|11|0|0", "**Orders|11|0|80", "**Payments|11|0|-30",
+            "1) Beginning Balance||375|", "2) Grants for Fees|10|-20|0", "2) Misc Charges|10|5|0", "2) Misc Charges|12|0|0", "2) Payments|10|-60|0",
+            "2) Product Costs|10|100|0", "2) Product Costs|12|0|0", "2) Service Fees|10|40|0", "2) Service Fees|12|10|0", "3) Ending Balance||450|"}
+        Using dialogs As New Dialogs
+            Assert.Contains("Record selection formula: {tblInventoryReports.UserName} = '" & user & "'", RunDaldatec(dialogs, file))
+            Assert.Equal(expected, WorkRows("RecordType, OrderID, PeriodReceiptDV, CurrentDV", file))
+            RunDaldatec(dialogs, file)
+            Assert.Equal(expected, WorkRows("RecordType, OrderID, PeriodReceiptDV, CurrentDV", file))
+            Assert.Equal({"Any activity while the report is generating can invalidate the report." & vbCrLf &
+                          "Continuing showing this notice for this report?"}, dialogs.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InventoryRecapWorkFileBalancesAroundThePeriod()
+        Const file As String = "rptInventoryTransactionRecap.rpt"
+        AddInventory()
+        Using dialogs As New Dialogs
+            Assert.Contains("Record selection formula: {tblInventoryReports.UserName} = '" & user & "'", RunDaldatec(dialogs, file, Chr(255) & "PickupDate=True"))
+            Assert.Single(dialogs.Messages)
+        End Using
+        Assert.Equal({"**EndingBalance||25", "**Orders|0|-2", "**Receipts|0|5", "0) Beginning Balance|6|", "1) Total Receipts|20|0", "1) Total Receipts||",
+                      "2) Total Distributions|-3|0", "2) Total Distributions||", "3) Total Positive Adjustments||", "4) Total Negative Adjustments|-1|0",
+                      "4) Total Negative Adjustments||", "5) Total Transfers/Transforms In/Out||", "6) Total Ending Balance|22|", "6) Total Ending Balance||"},
+                     WorkRows("RecordType, PeriodReceiptQty, CurrentQty", file))
+    End Sub
+
+    <Fact>
+    Public Sub MovementAndChangeWorkFilesSplitPriorAndPeriod()
+        AddInventory()
+        Using dialogs As New Dialogs
+            RunDaldatec(dialogs, "rptInventoryMovementOld.rpt")
+            RunDaldatec(dialogs, "rptInventoryChangeList.rpt")
+            Assert.Equal(2, dialogs.Messages.Count)
+        End Using
+        Const columns As String = "PriorReceiptQty, PeriodReceiptQty, PriorAdjustQty, PeriodAdjustQty, PriorShipQty, PeriodShipQty"
+        Assert.Equal({"10|20||||", "||0|-1||", "||||4|3"}, WorkRows(columns, "rptInventoryMovementOld.rpt"))
+        Assert.Equal({"100|10|0||||", "100|||||4|3", "101|0|20||||", "101|||0|-1||", "101|||||0|0", "102|0|0||||"},
+                     WorkRows("LogID, " & columns, "rptInventoryChangeList.rpt"))
     End Sub
 End Class
