@@ -8,6 +8,8 @@ Public Class ReportArchiveTests
     Private ReadOnly reports As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "reports-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly user As String = "u" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Private ReadOnly userFolder As String = IO.Path.Combine(Environment.GetEnvironmentVariable("APPDATA"), "FoodBank", "clsReportInterface", user)
+    Private Const Notice As String = "Any activity while the report is generating can invalidate the report." & vbCrLf &
+        "Continuing showing this notice for this report?"
 
     Private Sub AddReport(ByVal fileName As String, ByVal description As String, ByVal ParamArray lines() As String)
         IO.File.WriteAllLines(IO.Path.Combine(reports, fileName), {"Title=" & fileName}.Concat(lines))
@@ -72,7 +74,7 @@ Public Class ReportArchiveTests
     ' Runs a Daldatec report for January 2024 to the printer named after the user, answering No to the
     ' work-file notice; returns the printout.
     Private Function RunDaldatec(ByVal dialogs As Dialogs, ByVal fileName As String, Optional ByVal extra As String = "") As String
-        If Not db.Table("SELECT 1 FROM tblReport WHERE FileName = ?", fileName).Rows.Count > 0 Then AddReport(fileName, fileName, "Table=tblInventoryReports")
+        If db.Table("SELECT 1 FROM tblReport WHERE FileName = ?", fileName).Rows.Count = 0 Then AddReport(fileName, fileName, "Table=tblInventoryReports")
         dialogs.Answer = Function(text) DialogResult.No
         Dim report As ComTest = NewReport(fileName, "Print No Dialog")
         report.Application = "Daldatec"
@@ -182,6 +184,7 @@ Public Class ReportArchiveTests
         Assert.Equal({"Credit Memo/Agency", "Order Hard Copy/Agency", "PO/Donor", "PreReceipt/Donor"},
                      db.Table("SELECT WebDocumentType || '/' || EntityType FROM tblWebDocument ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
     End Sub
+
     <Fact>
     Public Sub ArWorkFileSplitsOrdersAroundThePeriodAndTheNoticeStaysHiddenAfterNo()
         Const file As String = "rptARStatementsByTransaction.rpt"
@@ -200,8 +203,7 @@ Public Class ReportArchiveTests
             Assert.Equal(expected, WorkRows("RecordType, OrderID, PeriodReceiptDV, CurrentDV", file))
             RunDaldatec(dialogs, file)
             Assert.Equal(expected, WorkRows("RecordType, OrderID, PeriodReceiptDV, CurrentDV", file))
-            Assert.Equal({"Any activity while the report is generating can invalidate the report." & vbCrLf &
-                          "Continuing showing this notice for this report?"}, dialogs.Messages)
+            Assert.Equal({Notice}, dialogs.Messages)
         End Using
     End Sub
 
@@ -211,7 +213,7 @@ Public Class ReportArchiveTests
         AddInventory()
         Using dialogs As New Dialogs
             Assert.Contains("Record selection formula: {tblInventoryReports.UserName} = '" & user & "'", RunDaldatec(dialogs, file, Chr(255) & "PickupDate=True"))
-            Assert.Single(dialogs.Messages)
+            Assert.Equal({Notice}, dialogs.Messages)
         End Using
         Assert.Equal({"**EndingBalance||25", "**Orders|0|-2", "**Receipts|0|5", "0) Beginning Balance|6|", "1) Total Receipts|20|0", "1) Total Receipts||",
                       "2) Total Distributions|-3|0", "2) Total Distributions||", "3) Total Positive Adjustments||", "4) Total Negative Adjustments|-1|0",
@@ -225,7 +227,7 @@ Public Class ReportArchiveTests
         Using dialogs As New Dialogs
             RunDaldatec(dialogs, "rptInventoryMovementOld.rpt")
             RunDaldatec(dialogs, "rptInventoryChangeList.rpt")
-            Assert.Equal(2, dialogs.Messages.Count)
+            Assert.Equal({Notice, Notice}, dialogs.Messages)
         End Using
         Const columns As String = "PriorReceiptQty, PeriodReceiptQty, PriorAdjustQty, PeriodAdjustQty, PriorShipQty, PeriodShipQty"
         Assert.Equal({"10|20||||", "||0|-1||", "||||4|3"}, WorkRows(columns, "rptInventoryMovementOld.rpt"))
