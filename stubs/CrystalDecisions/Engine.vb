@@ -270,7 +270,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
 
         ' A PDF literal string in WinAnsi (Latin-1) bytes, escaped; other characters become '?'.
         Private Shared Function PdfString(s As String) As String
-            Return "(" & String.Concat(If(s, "").Select(Function(c) If("\()".Contains(c), "\" & c,
+            Return "(" & String.Concat(s.Select(Function(c) If("\()".Contains(c), "\" & c,
                 If(AscW(c) >= 32 AndAlso AscW(c) < 127, CStr(c), If(AscW(c) > 159 AndAlso AscW(c) < 256, "\" & Convert.ToString(AscW(c), 8), "?"))))) & ")"
         End Function
     End Class
