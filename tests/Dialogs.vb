@@ -3,8 +3,10 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Test helper: plays the user at the modal windows a run opens. A WinForms timer on the test's thread
-''' ticks inside every modal loop; it records each message box's text and answers it, and hands any
-''' other new form to the action registered for its type name (or its title).
+''' ticks inside every modal loop; it records each message box's text and answers it, and posts any
+''' other new form to the action registered for its type name (or its title), on the form's own message
+''' loop, so that the timer goes on answering the boxes the action opens. A failing action closes its form,
+''' and Dispose then throws what failed.
 ''' </summary>
 Public Class Dialogs
     Implements IDisposable
@@ -13,6 +15,7 @@ Public Class Dialogs
     Public Answer As Func(Of String, DialogResult) = Function(text) DialogResult.OK
     Private ReadOnly actions As New Dictionary(Of String, Action(Of Form))
     Private ReadOnly seen As New HashSet(Of Form)
+    Private failure As Exception
     Private WithEvents timer As New Timer With {.Interval = 100}
 
     Public Sub New()
@@ -35,7 +38,14 @@ Public Class Dialogs
             ElseIf actions.ContainsKey(f.GetType().Name) OrElse actions.ContainsKey(f.Text) Then
                 seen.Add(f)
                 Dim action As Action(Of Form) = If(actions.ContainsKey(f.GetType().Name), actions(f.GetType().Name), actions(f.Text))
-                action(f)
+                f.BeginInvoke(New Action(Sub()
+                                             Try
+                                                 action(f)
+                                             Catch ex As Exception
+                                                 failure = ex
+                                                 If Not f.IsDisposed Then f.Close()
+                                             End Try
+                                         End Sub))
             End If
         Next
     End Sub
@@ -52,5 +62,6 @@ Public Class Dialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
+        If failure IsNot Nothing Then Throw New Exception("A step on a form failed", failure)
     End Sub
 End Class

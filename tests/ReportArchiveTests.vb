@@ -35,8 +35,7 @@ Public Class ReportArchiveTests
                 "(4, 'O4', 4, 1), (5, 'O5', 5, 0)")
     End Sub
 
-    ' Runs the statements export as the host does: fills the named Setup tab values and presses Export (after
-    ' the Dialogs tick, so that its timer can answer the confirm).
+    ' Runs the statements export as the host does: fills the named Setup tab values and presses Export.
     Private Function ExportStatements(ByVal dialogs As Dialogs, ByVal ParamArray checked() As String) As DataTable
         dialogs.Answer = Function(text) DialogResult.Yes
         dialogs.OnForm("frmReport", Sub(f)
@@ -47,7 +46,7 @@ Public Class ReportArchiveTests
                                                 If checked.Contains(c.Tag) Then CType(c, CheckBox).Checked = True
                                             Next
                                         Next
-                                        f.BeginInvoke(New Action(AddressOf CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick))
+                                        CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
                                     End Sub)
         Dim report As ComTest = NewReport("rptARStatements.rpt", "Export")
         report.OutputDestination = IO.Path.Combine(reports, "statements.pdf")

@@ -9,7 +9,6 @@ Public Class ReportManagerTests
     Private ReadOnly db As New TestDb
     Private ReadOnly reports As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "reports-" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly machine As String = Environment.MachineName
-    Private failure As Exception
     Private ReadOnly printer As String = "Office" & Guid.NewGuid().ToString("N")
 
     <Fact>
@@ -35,7 +34,7 @@ Public Class ReportManagerTests
         Dim shown As New List(Of String)
 
         Using d As New Dialogs
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             Dim setup = Find(Of TabPage)(f, "TabSetup")
                                             For i = 1 To 6
                                                 Dim c = setup.Controls.Find("PARAM" & i & "Value", True).Single()
@@ -48,11 +47,10 @@ Public Class ReportManagerTests
                                             Find(Of Control)(setup, "PARAM4Value").Text = "West"
                                             Find(Of Control)(setup, "PARAM6Value").Text = "weekly"
                                             Click(f, "cmdOK")
-                                        End Sub))
+                                        End Sub)
             host.Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Assert.Equal({"DateTimePicker:2024-01-15", "CheckBox:True", "TextBox:25", "ComboBox:South[North,South,West]",
                       "ComboBox:Bread Basket[Bread Basket,Soup Kitchen]", "TextBox:none"}, shown)
         Dim saved = db.Table("SELECT ParameterName, ParameterValue FROM tblReportUseParameter WHERE ReportUseID = 7").Rows.Cast(Of DataRow).
@@ -79,7 +77,7 @@ Public Class ReportManagerTests
         WriteReport("rptParams.rpt", "Title=Parameters", "Parameter=Minimum|NumberParameter|Minimum", "Parameter=Region|StringParameter|Which region")
         Dim seen As New List(Of String)
         Using d As New Dialogs
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             Dim setup = Find(Of Control)(f, "TabSetup")
                                             Dim number = Find(Of Control)(setup, "PARAM1Value")
                                             For Each key In "7x"
@@ -90,11 +88,10 @@ Public Class ReportManagerTests
                                             seen.Add(String.Join(",", From i In {1, 2} Select setup.Controls.Find("PARAM" & i & "Value", True).Length & ":" &
                                                                       String.Join("", setup.Controls.Find("PARAM" & i & "Label", True).Select(Function(c) c.Text))))
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             NewHost("rptParams.rpt", "Preview", "Agency").Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Assert.Equal({"7=False", "x=True", "1:Minimum,1:Which region"}, seen)
         Assert.Equal({"PARAM2", "TEXT", "Which region", "?Region"}, db.Table("SELECT SortSelect, DataType, DisplayName, FieldName FROM tblReportDet WHERE ReportID = 1 AND SortSelect = 'PARAM2'").Rows(0).ItemArray.Select(Function(v) CStr(v)))
     End Sub
@@ -112,7 +109,7 @@ Public Class ReportManagerTests
         host.Copies = 1
         Dim seen As New List(Of String), myReports As New List(Of String), captions As New List(Of String)
         Using d As New Dialogs
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             Dim combo = Find(Of ComboBox)(f, "cmbReports")
                                             Dim grid = Find(Of UltraGrid)(f, "DataGridReports")
                                             seen.Add(String.Join(",", combo.Items.Cast(Of DataRowView).Select(Function(r) r("ReportGroup"))))
@@ -137,11 +134,10 @@ Public Class ReportManagerTests
                                             seen.Add(CStr(f.Visible))
                                             f.Size = New Size(720, 640)
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             host.Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Assert.Equal({"**My Reports,Agency,Finance", "Agency List", "Ledger,Budget", "FileName,Description,Comment", "Agency List", "True"}, seen)
         Assert.Equal({"Add Report to MyReports", "rptAgencyList.rpt,rptLedger.rpt", "Remove Report from MyReports", "rptAgencyList.rpt"}, myReports)
         Assert.Equal({"Export", "Print", "Preview", "Print"}, captions)
@@ -153,10 +149,10 @@ Public Class ReportManagerTests
         Assert.True(IO.File.Exists(IO.Path.Combine(folder, "Tables.ugd")) AndAlso IO.File.Exists(IO.Path.Combine(folder, "Fields.ugd")))
         Dim reopened As Size
         Using d As New Dialogs
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             reopened = f.Size
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             host.Execute_Report()
         End Using
         Assert.Equal(New Size(720, 640), reopened)
@@ -169,7 +165,7 @@ Public Class ReportManagerTests
         host.OutputDestination = IO.Path.Combine(reports, "out.txt")
         Dim seen As New List(Of String)
         Using d As New Dialogs
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             OpenReport(f)
                                             Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
                                             seen.Add(String.Join(",", tables.Rows.Select(Function(r) r.Cells("Table Name").Value & "." & r.Cells("Field").Value)))
@@ -185,11 +181,10 @@ Public Class ReportManagerTests
                                             Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
                                             Click(f, "cmdOK")
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             host.Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Assert.Equal({"Agencies.Agency Ref,Agencies.Balance,Agencies.Gets Statements",
                       "Does Not Equal,Equals,Greater Than,Greater Than or Equals,Less Than,Less Than or Equals",
                       "Bread Basket=B2,Soup Kitchen=A1", "Bread Basket", "Agencies: Agency Ref is Bread Basket,,"}, seen)
@@ -208,7 +203,7 @@ Public Class ReportManagerTests
         Dim selectSql = Function() String.Join("|", db.Table("SELECT tblTableSelect.FriendlyName, SelectSQL FROM tblReportUseTableSelect " &
                                                             "JOIN tblTableSelect ON tblTableSelect.TableSelectID = tblReportUseTableSelect.TableSelectID").Rows.Cast(Of DataRow).Select(Function(r) r(0) & ":" & r(1)))
         Using d As New Dialogs With {.Answer = Function(text) DialogResult.Yes}
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             OpenReport(f)
                                             OpenField(f, "Balance")
                                             seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)) & "=" & Find(Of Control)(f, "cmbOperator").Text)
@@ -240,11 +235,10 @@ Public Class ReportManagerTests
                                             Click(f, "cmdUseTableSelect")
                                             seen.Add(selectSql() & "/" & Find(Of Control)(f, "txtSelections").Text.Replace(vbCr, "").Replace(vbLf, "|"))
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             NewHost("", "", "Agency").Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Assert.Equal({"Between,Does Not Equal,Equals,Greater Than,Greater Than or Equals,Less Than,Less Than or Equals,Not Between=Between",
                       ": (({tblAgency.AgencyRef}='B2'))", ":/0", "Kitchen only: (({tblAgency.AgencyRef}='A1'))/Kitchen only,Kitchen only,Kitchen only",
                       "/False", "Kitchen only: (({tblAgency.AgencyRef}='A1'))/Optional Selections: |Agencies: Agency Ref is Soup Kitchen"}, seen)
@@ -264,7 +258,7 @@ Public Class ReportManagerTests
                                             combo.Text = choice
                                             Click(c, If(choice = "Cancel", "Cancel_Button", "OK_Button"))
                                         End Sub)
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             OpenReport(f)
                                             For Each field In {"Agency Ref", "Balance"}
                                                 OpenField(f, field)
@@ -281,11 +275,10 @@ Public Class ReportManagerTests
                                                 seen.Add(selections())
                                             Next
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             NewHost("", "", "Agency").Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Dim offered = "Agency Ref (Field),Agencies(Table),All optional selections=Agency Ref (Field)"
         Assert.Equal({"1/1({tblAgency.AgencyRef}='A1')|2({tblAgency.Balance}=10)/ (({tblAgency.AgencyRef}='A1')) AND  (({tblAgency.Balance}=10))",
                       offered, "1/1({tblAgency.AgencyRef}='A1')|2({tblAgency.Balance}=10)/ (({tblAgency.AgencyRef}='A1')) AND  (({tblAgency.Balance}=10))",
@@ -305,7 +298,7 @@ Public Class ReportManagerTests
                                             Find(Of Control)(c, "cmbClearType").Text = "All optional selections"
                                             Click(c, "OK_Button")
                                         End Sub)
-            d.OnForm("frmReport", Steps(Sub(f)
+            d.OnForm("frmReport", Sub(f)
                                             OpenReport(f)
                                             OpenField(f, "Agency Ref")
                                             Find(Of ComboBox)(f, "cmbValues").SelectedValue = "A1"
@@ -326,11 +319,10 @@ Public Class ReportManagerTests
                                             Click(f, "cmdDeleteReportOptionalSelect")
                                             seen.Add(CStr(Find(Of Control)(f, "pnlReportSelectionsUse").Visible))
                                             f.Close()
-                                        End Sub))
+                                        End Sub)
             host.Execute_Report()
         End Using
 
-        Assert.Null(failure)
         Assert.Equal({"Kitchen set/1", "/", "1/Kitchen set/Agencies: Agency Ref is Soup Kitchen,,", "False"}, seen)
         Dim saved = db.Table("SELECT ReportID, UserID, MachineName, FriendlyName, TableSelectID FROM tblReportOptions " &
                              "JOIN tblReportOptionsDet ON tblReportOptionsDet.ReportOptionsID = tblReportOptions.ReportOptionsID").Rows.Cast(Of DataRow).Single()
@@ -371,19 +363,6 @@ Public Class ReportManagerTests
     Private Sub WriteReport(ByVal name As String, ByVal ParamArray lines() As String)
         IO.File.WriteAllLines(IO.Path.Combine(reports, name), lines)
     End Sub
-
-    ' The user's steps on a form once it shows, posted to its message loop so that Dialogs' timer (which Mono does
-    ' not run again while a tick is busy) answers the message boxes they open; a failing step closes the form.
-    Private Function Steps(ByVal work As Action(Of Form)) As Action(Of Form)
-        Return Sub(f) f.BeginInvoke(New Action(Sub()
-                                                   Try
-                                                       work(f)
-                                                   Catch ex As Exception
-                                                       failure = ex
-                                                       If Not f.IsDisposed Then f.Close()
-                                                   End Try
-                                               End Sub))
-    End Function
 
     Private Function PrintedText() As String
         Return IO.File.ReadAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), printer & "-1.txt"))
