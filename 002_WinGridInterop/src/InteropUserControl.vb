@@ -1548,7 +1548,7 @@ Err_Executed:
 
         ' Enter reuses the double-click handler with an argument of Nothing; that handler reads
         ' only the active row.
-        If e.KeyValue = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             UltraGrid1_DoubleClickRow(sender, dblClickArgs)
             Exit Sub
         End If
