@@ -35,19 +35,19 @@ Public Class ReportManagerTests
 
         Using d As New Dialogs
             d.OnForm("frmReport", Sub(f)
-                                            Dim setup = Find(Of TabPage)(f, "TabSetup")
-                                            For i = 1 To 6
-                                                Dim c = setup.Controls.Find("PARAM" & i & "Value", True).Single()
-                                                shown.Add(c.GetType().Name & ":" & If(TypeOf c Is CheckBox, CStr(CType(c, CheckBox).Checked),
-                                                          If(TypeOf c Is DateTimePicker, CType(c, DateTimePicker).Value.ToString("yyyy-MM-dd"), c.Text)) &
-                                                          If(TypeOf c Is ComboBox, "[" & String.Join(",", CType(c, ComboBox).Items.Cast(Of Object)) & "]", ""))
-                                            Next
-                                            Find(Of CheckBox)(setup, "PARAM2Value").Checked = False
-                                            Find(Of Control)(setup, "PARAM3Value").Text = "40"
-                                            Find(Of Control)(setup, "PARAM4Value").Text = "West"
-                                            Find(Of Control)(setup, "PARAM6Value").Text = "weekly"
-                                            Click(f, "cmdOK")
-                                        End Sub)
+                                      Dim setup = Find(Of TabPage)(f, "TabSetup")
+                                      For i = 1 To 6
+                                          Dim c = setup.Controls.Find("PARAM" & i & "Value", True).Single()
+                                          shown.Add(c.GetType().Name & ":" & If(TypeOf c Is CheckBox, CStr(CType(c, CheckBox).Checked),
+                                                    If(TypeOf c Is DateTimePicker, CType(c, DateTimePicker).Value.ToString("yyyy-MM-dd"), c.Text)) &
+                                                    If(TypeOf c Is ComboBox, "[" & String.Join(",", CType(c, ComboBox).Items.Cast(Of Object)) & "]", ""))
+                                      Next
+                                      Find(Of CheckBox)(setup, "PARAM2Value").Checked = False
+                                      Find(Of Control)(setup, "PARAM3Value").Text = "40"
+                                      Find(Of Control)(setup, "PARAM4Value").Text = "West"
+                                      Find(Of Control)(setup, "PARAM6Value").Text = "weekly"
+                                      Click(f, "cmdOK")
+                                  End Sub)
             host.Execute_Report()
         End Using
 
@@ -78,17 +78,17 @@ Public Class ReportManagerTests
         Dim seen As New List(Of String)
         Using d As New Dialogs
             d.OnForm("frmReport", Sub(f)
-                                            Dim setup = Find(Of Control)(f, "TabSetup")
-                                            Dim number = Find(Of Control)(setup, "PARAM1Value")
-                                            For Each key In "7x"
-                                                Dim e As New KeyPressEventArgs(key)
-                                                Raise(number, "OnKeyPress", e)
-                                                seen.Add(key & "=" & e.Handled)
-                                            Next
-                                            seen.Add(String.Join(",", From i In {1, 2} Select setup.Controls.Find("PARAM" & i & "Value", True).Length & ":" &
-                                                                      String.Join("", setup.Controls.Find("PARAM" & i & "Label", True).Select(Function(c) c.Text))))
-                                            f.Close()
-                                        End Sub)
+                                      Dim setup = Find(Of Control)(f, "TabSetup")
+                                      Dim number = Find(Of Control)(setup, "PARAM1Value")
+                                      For Each key In "7x"
+                                          Dim e As New KeyPressEventArgs(key)
+                                          Raise(number, "OnKeyPress", e)
+                                          seen.Add(key & "=" & e.Handled)
+                                      Next
+                                      seen.Add(String.Join(",", From i In {1, 2} Select setup.Controls.Find("PARAM" & i & "Value", True).Length & ":" &
+                                                                String.Join("", setup.Controls.Find("PARAM" & i & "Label", True).Select(Function(c) c.Text))))
+                                      f.Close()
+                                  End Sub)
             NewHost("rptParams.rpt", "Preview", "Agency").Execute_Report()
         End Using
 
@@ -110,31 +110,31 @@ Public Class ReportManagerTests
         Dim seen As New List(Of String), myReports As New List(Of String), captions As New List(Of String)
         Using d As New Dialogs
             d.OnForm("frmReport", Sub(f)
-                                            Dim combo = Find(Of ComboBox)(f, "cmbReports")
-                                            Dim grid = Find(Of UltraGrid)(f, "DataGridReports")
-                                            seen.Add(String.Join(",", combo.Items.Cast(Of DataRowView).Select(Function(r) r("ReportGroup"))))
-                                            seen.Add(Descriptions(grid))
-                                            combo.SelectedValue = "Finance"
-                                            seen.Add(Descriptions(grid))
-                                            seen.Add(String.Join(",", grid.DisplayLayout.Bands(0).Columns.Where(Function(c) Not c.Hidden).Select(Function(c) c.Key)))
-                                            Click(f, "cmdShowMyReports")
-                                            seen.Add(Descriptions(grid))
-                                            combo.SelectedValue = "Finance"
-                                            DoubleClick(grid, grid.Rows(0))
-                                            For i = 1 To 2
-                                                myReports.Add(Find(Of Control)(f, "cmdMyReports").Text)
-                                                Click(f, "cmdMyReports")
-                                                myReports.Add(String.Join(",", db.Table("SELECT FileName FROM tblMyReports WHERE UserName = 'tester' ORDER BY FileName").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
-                                            Next
-                                            For Each radio In {"RadioButtonExport", "RadioButtonPrinterSel", "RadioButtonWindow", "RadioButtonPrinterDefault"}
-                                                Find(Of RadioButton)(f, radio).PerformClick()
-                                                captions.Add(Find(Of Control)(f, "cmdOK").Text)
-                                            Next
-                                            Click(f, "cmdOK")
-                                            seen.Add(CStr(f.Visible))
-                                            f.Size = New Size(720, 640)
-                                            f.Close()
-                                        End Sub)
+                                      Dim combo = Find(Of ComboBox)(f, "cmbReports")
+                                      Dim grid = Find(Of UltraGrid)(f, "DataGridReports")
+                                      seen.Add(String.Join(",", combo.Items.Cast(Of DataRowView).Select(Function(r) r("ReportGroup"))))
+                                      seen.Add(Descriptions(grid))
+                                      combo.SelectedValue = "Finance"
+                                      seen.Add(Descriptions(grid))
+                                      seen.Add(String.Join(",", grid.DisplayLayout.Bands(0).Columns.Where(Function(c) Not c.Hidden).Select(Function(c) c.Key)))
+                                      Click(f, "cmdShowMyReports")
+                                      seen.Add(Descriptions(grid))
+                                      combo.SelectedValue = "Finance"
+                                      DoubleClick(grid, grid.Rows(0))
+                                      For i = 1 To 2
+                                          myReports.Add(Find(Of Control)(f, "cmdMyReports").Text)
+                                          Click(f, "cmdMyReports")
+                                          myReports.Add(String.Join(",", db.Table("SELECT FileName FROM tblMyReports WHERE UserName = 'tester' ORDER BY FileName").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+                                      Next
+                                      For Each radio In {"RadioButtonExport", "RadioButtonPrinterSel", "RadioButtonWindow", "RadioButtonPrinterDefault"}
+                                          Find(Of RadioButton)(f, radio).PerformClick()
+                                          captions.Add(Find(Of Control)(f, "cmdOK").Text)
+                                      Next
+                                      Click(f, "cmdOK")
+                                      seen.Add(CStr(f.Visible))
+                                      f.Size = New Size(720, 640)
+                                      f.Close()
+                                  End Sub)
             host.Execute_Report()
         End Using
 
@@ -150,9 +150,9 @@ Public Class ReportManagerTests
         Dim reopened As Size
         Using d As New Dialogs
             d.OnForm("frmReport", Sub(f)
-                                            reopened = f.Size
-                                            f.Close()
-                                        End Sub)
+                                      reopened = f.Size
+                                      f.Close()
+                                  End Sub)
             host.Execute_Report()
         End Using
         Assert.Equal(New Size(720, 640), reopened)
@@ -166,22 +166,22 @@ Public Class ReportManagerTests
         Dim seen As New List(Of String)
         Using d As New Dialogs
             d.OnForm("frmReport", Sub(f)
-                                            OpenReport(f)
-                                            Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
-                                            seen.Add(String.Join(",", tables.Rows.Select(Function(r) r.Cells("Table Name").Value & "." & r.Cells("Field").Value)))
-                                            OpenField(f, "Agency Ref")
-                                            Dim values = Find(Of ComboBox)(f, "cmbValues")
-                                            seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)))
-                                            seen.Add(String.Join(",", values.Items.Cast(Of DataRowView).Select(Function(r) r("Label") & "=" & r("Value"))))
-                                            values.SelectedValue = "B2"
-                                            Click(f, "cmdAddValue")
-                                            seen.Add(Descriptions(Find(Of UltraGrid)(f, "DataGridField"), "FriendlyFieldValue"))
-                                            Click(f, "cmdSaveTableSelect")
-                                            seen.Add(Descriptions(tables, "Field Selection"))
-                                            Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
-                                            Click(f, "cmdOK")
-                                            f.Close()
-                                        End Sub)
+                                      OpenReport(f)
+                                      Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
+                                      seen.Add(String.Join(",", tables.Rows.Select(Function(r) r.Cells("Table Name").Value & "." & r.Cells("Field").Value)))
+                                      OpenField(f, "Agency Ref")
+                                      Dim values = Find(Of ComboBox)(f, "cmbValues")
+                                      seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)))
+                                      seen.Add(String.Join(",", values.Items.Cast(Of DataRowView).Select(Function(r) r("Label") & "=" & r("Value"))))
+                                      values.SelectedValue = "B2"
+                                      Click(f, "cmdAddValue")
+                                      seen.Add(Descriptions(Find(Of UltraGrid)(f, "DataGridField"), "FriendlyFieldValue"))
+                                      Click(f, "cmdSaveTableSelect")
+                                      seen.Add(Descriptions(tables, "Field Selection"))
+                                      Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
+                                      Click(f, "cmdOK")
+                                      f.Close()
+                                  End Sub)
             host.Execute_Report()
         End Using
 
@@ -204,38 +204,38 @@ Public Class ReportManagerTests
                                                             "JOIN tblTableSelect ON tblTableSelect.TableSelectID = tblReportUseTableSelect.TableSelectID").Rows.Cast(Of DataRow).Select(Function(r) r(0) & ":" & r(1)))
         Using d As New Dialogs With {.Answer = Function(text) DialogResult.Yes}
             d.OnForm("frmReport", Sub(f)
-                                            OpenReport(f)
-                                            OpenField(f, "Balance")
-                                            seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)) & "=" & Find(Of Control)(f, "cmbOperator").Text)
-                                            Click(f, "cmdSaveTableSelect")
-                                            OpenField(f, "Agency Ref")
-                                            Dim values = Find(Of ComboBox)(f, "cmbValues")
-                                            Find(Of Control)(f, "cmbOperator").Text = "Equals"
-                                            For Each v In {"A1", "B2"}
-                                                values.SelectedValue = v
-                                                Click(f, "cmdAddValue")
-                                            Next
-                                            Dim field = Find(Of UltraGrid)(f, "DataGridField")
-                                            field.Rows.First(Function(r) CStr(r.Cells("FieldValue").Value) = "A1").Selected = True
-                                            PressDelete(field)
-                                            seen.Add(selectSql())
-                                            Click(f, "cmdDeleteValue")
-                                            seen.Add(selectSql() & "/" & field.Rows.Count)
-                                            values.SelectedValue = "A1"
-                                            Click(f, "cmdAddValue")
-                                            Find(Of Control)(f, "txtFriendlyName").Text = "Kitchen only"
-                                            Click(f, "cmdSaveTableSelect")
-                                            seen.Add(selectSql() & "/" & Descriptions(Find(Of UltraGrid)(f, "DataGridTables"), "Table Selection"))
-                                            OpenField(f, "Agency Ref")
-                                            Click(f, "cmdClearAll")
-                                            seen.Add(selectSql() & "/" & Find(Of Control)(f, "pnlTablestuff").Visible)
-                                            OpenField(f, "Agency Ref")
-                                            Dim saved = Find(Of ComboBox)(f, "cmbTableSelectSaved")
-                                            saved.SelectedIndex = 0
-                                            Click(f, "cmdUseTableSelect")
-                                            seen.Add(selectSql() & "/" & Find(Of Control)(f, "txtSelections").Text.Replace(vbCr, "").Replace(vbLf, "|"))
-                                            f.Close()
-                                        End Sub)
+                                      OpenReport(f)
+                                      OpenField(f, "Balance")
+                                      seen.Add(String.Join(",", Find(Of ComboBox)(f, "cmbOperator").Items.Cast(Of Object)) & "=" & Find(Of Control)(f, "cmbOperator").Text)
+                                      Click(f, "cmdSaveTableSelect")
+                                      OpenField(f, "Agency Ref")
+                                      Dim values = Find(Of ComboBox)(f, "cmbValues")
+                                      Find(Of Control)(f, "cmbOperator").Text = "Equals"
+                                      For Each v In {"A1", "B2"}
+                                          values.SelectedValue = v
+                                          Click(f, "cmdAddValue")
+                                      Next
+                                      Dim field = Find(Of UltraGrid)(f, "DataGridField")
+                                      field.Rows.First(Function(r) CStr(r.Cells("FieldValue").Value) = "A1").Selected = True
+                                      PressDelete(field)
+                                      seen.Add(selectSql())
+                                      Click(f, "cmdDeleteValue")
+                                      seen.Add(selectSql() & "/" & field.Rows.Count)
+                                      values.SelectedValue = "A1"
+                                      Click(f, "cmdAddValue")
+                                      Find(Of Control)(f, "txtFriendlyName").Text = "Kitchen only"
+                                      Click(f, "cmdSaveTableSelect")
+                                      seen.Add(selectSql() & "/" & Descriptions(Find(Of UltraGrid)(f, "DataGridTables"), "Table Selection"))
+                                      OpenField(f, "Agency Ref")
+                                      Click(f, "cmdClearAll")
+                                      seen.Add(selectSql() & "/" & Find(Of Control)(f, "pnlTablestuff").Visible)
+                                      OpenField(f, "Agency Ref")
+                                      Dim saved = Find(Of ComboBox)(f, "cmbTableSelectSaved")
+                                      saved.SelectedIndex = 0
+                                      Click(f, "cmdUseTableSelect")
+                                      seen.Add(selectSql() & "/" & Find(Of Control)(f, "txtSelections").Text.Replace(vbCr, "").Replace(vbLf, "|"))
+                                      f.Close()
+                                  End Sub)
             NewHost("", "", "Agency").Execute_Report()
         End Using
 
@@ -259,23 +259,23 @@ Public Class ReportManagerTests
                                             Click(c, If(choice = "Cancel", "Cancel_Button", "OK_Button"))
                                         End Sub)
             d.OnForm("frmReport", Sub(f)
-                                            OpenReport(f)
-                                            For Each field In {"Agency Ref", "Balance"}
-                                                OpenField(f, field)
-                                                Find(Of Control)(f, "cmbOperator").Text = "Equals"
-                                                Find(Of ComboBox)(f, "cmbValues").SelectedIndex = 1
-                                                Click(f, "cmdAddValue")
-                                                Click(f, "cmdSaveTableSelect")
-                                            Next
-                                            Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
-                                            seen.Add(selections())
-                                            For Each choice In {"Cancel", "Agency Ref (Field)", "Agencies(Table)"}
-                                                tables.Rows.First(Function(r) CStr(r.Cells("Field").Value) = "Agency Ref").Activate()
-                                                PressDelete(tables)
-                                                seen.Add(selections())
-                                            Next
-                                            f.Close()
-                                        End Sub)
+                                      OpenReport(f)
+                                      For Each field In {"Agency Ref", "Balance"}
+                                          OpenField(f, field)
+                                          Find(Of Control)(f, "cmbOperator").Text = "Equals"
+                                          Find(Of ComboBox)(f, "cmbValues").SelectedIndex = 1
+                                          Click(f, "cmdAddValue")
+                                          Click(f, "cmdSaveTableSelect")
+                                      Next
+                                      Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
+                                      seen.Add(selections())
+                                      For Each choice In {"Cancel", "Agency Ref (Field)", "Agencies(Table)"}
+                                          tables.Rows.First(Function(r) CStr(r.Cells("Field").Value) = "Agency Ref").Activate()
+                                          PressDelete(tables)
+                                          seen.Add(selections())
+                                      Next
+                                      f.Close()
+                                  End Sub)
             NewHost("", "", "Agency").Execute_Report()
         End Using
 
@@ -299,27 +299,27 @@ Public Class ReportManagerTests
                                             Click(c, "OK_Button")
                                         End Sub)
             d.OnForm("frmReport", Sub(f)
-                                            OpenReport(f)
-                                            OpenField(f, "Agency Ref")
-                                            Find(Of ComboBox)(f, "cmbValues").SelectedValue = "A1"
-                                            Click(f, "cmdAddValue")
-                                            Click(f, "cmdSaveTableSelect")
-                                            Find(Of Control)(f, "txtReportUseFriendlyName").Text = "Kitchen set"
-                                            Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
-                                            Click(f, "cmdOK")
-                                            Dim sets = Find(Of ComboBox)(f, "cmbSavedOptionalParams")
-                                            seen.Add(String.Join(",", sets.Items.Cast(Of DataRowView).Select(Function(r) r("FriendlyName"))) & "/" & links())
-                                            Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
-                                            tables.Rows(0).Activate()
-                                            PressDelete(tables)
-                                            seen.Add(links() & "/" & Find(Of Control)(f, "txtSelections").Text)
-                                            sets.SelectedIndex = 0
-                                            Click(f, "cmdUseSavedParams")
-                                            seen.Add(links() & "/" & Find(Of Control)(f, "txtReportUseFriendlyName").Text & "/" & Descriptions(tables, "Field Selection"))
-                                            Click(f, "cmdDeleteReportOptionalSelect")
-                                            seen.Add(CStr(Find(Of Control)(f, "pnlReportSelectionsUse").Visible))
-                                            f.Close()
-                                        End Sub)
+                                      OpenReport(f)
+                                      OpenField(f, "Agency Ref")
+                                      Find(Of ComboBox)(f, "cmbValues").SelectedValue = "A1"
+                                      Click(f, "cmdAddValue")
+                                      Click(f, "cmdSaveTableSelect")
+                                      Find(Of Control)(f, "txtReportUseFriendlyName").Text = "Kitchen set"
+                                      Find(Of RadioButton)(f, "RadioButtonExport").PerformClick()
+                                      Click(f, "cmdOK")
+                                      Dim sets = Find(Of ComboBox)(f, "cmbSavedOptionalParams")
+                                      seen.Add(String.Join(",", sets.Items.Cast(Of DataRowView).Select(Function(r) r("FriendlyName"))) & "/" & links())
+                                      Dim tables = Find(Of UltraGrid)(f, "DataGridTables")
+                                      tables.Rows(0).Activate()
+                                      PressDelete(tables)
+                                      seen.Add(links() & "/" & Find(Of Control)(f, "txtSelections").Text)
+                                      sets.SelectedIndex = 0
+                                      Click(f, "cmdUseSavedParams")
+                                      seen.Add(links() & "/" & Find(Of Control)(f, "txtReportUseFriendlyName").Text & "/" & Descriptions(tables, "Field Selection"))
+                                      Click(f, "cmdDeleteReportOptionalSelect")
+                                      seen.Add(CStr(Find(Of Control)(f, "pnlReportSelectionsUse").Visible))
+                                      f.Close()
+                                  End Sub)
             host.Execute_Report()
         End Using
 
