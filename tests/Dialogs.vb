@@ -65,3 +65,15 @@ Public Class Dialogs
         If failure IsNot Nothing Then Throw New Exception("A step on a form failed", failure)
     End Sub
 End Class
+
+''' <summary>Test helper: the user's steps on a form's controls.</summary>
+Public Module FormSteps
+    Public Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return CType(parent.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>Calls a control's protected On... method, as WinForms does when the user acts.</summary>
+    Public Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+    End Sub
+End Module

@@ -274,8 +274,7 @@ Public Class GridJobsTests
     End Function
 
     Private Sub Raise(ByVal method As String, ByVal e As EventArgs, Optional ByVal target As Control = Nothing)
-        target = If(target, view)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+        FormSteps.Raise(If(target, view), method, e)
         Application.DoEvents()
     End Sub
 

@@ -252,10 +252,6 @@ Public Class ReportJobsTests
         Return New ComTest With {.UserID = "clerk", .OutputType = "Add Web Document", .WebDocumentType = "Contract", .EntityType = "Agency", .EntityID = "5", .EntityRef = "A005"}
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal name As String) As T
-        Return CType(f.Controls.Find(name, True)(0), T)
-    End Function
-
     Private Function Run(ByVal report As ComTest, Optional ByVal onForm As String = Nothing, Optional ByVal action As Action(Of Form) = Nothing) As List(Of String)
         report.ConnectionString = db.ConnectionString
         report.ReportLocation = reports

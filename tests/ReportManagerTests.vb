@@ -1,5 +1,4 @@
 Imports System.Linq
-Imports System.Reflection
 Imports Xunit
 Imports clsReportInterface
 Imports Infragistics.Win.UltraWinGrid
@@ -383,15 +382,7 @@ Public Class ReportManagerTests
         Raise(CType(grid.Controls(0), DataGridView), "OnKeyDown", New KeyEventArgs(Keys.Delete))
     End Sub
 
-    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
-    End Sub
-
     Private Shared Sub Click(ByVal f As Form, ByVal name As String)
         Find(Of Button)(f, name).PerformClick()
     End Sub
-
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
-        Return CType(parent.Controls.Find(name, True)(0), T)
-    End Function
 End Class
