@@ -1,4 +1,5 @@
 Imports System.Linq
+Imports System.Reflection
 Imports Xunit
 Imports clsReportInterface
 Imports Infragistics.Win.UltraWinGrid
