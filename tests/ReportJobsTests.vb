@@ -143,18 +143,24 @@ Public Class ReportJobsTests
         SeedSales()
         Run(Sales("Preview"))
         Dim view As Form = OpenForm("frmViewReport"), here As String = Environment.CurrentDirectory
-        ' Under Mono C:\Exported\ lies in the current folder, where the file layer reads it as C:/Exported/
-        ' while Directory.CreateDirectory makes one folder named "C:\Exported\" (which only rm removes): the machine must have C:/Exported.
-        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(work, "C:", "Exported")).Parent.Parent.FullName
+        ' Under Mono C:\Exported\ is the folder C:/Exported in the current one.
+        Environment.CurrentDirectory = work
+        Dim exported As String = Path.Combine(work, "C:", "Exported")
         Try
-            Find(Of ComboBox)(view, "exportTypesList").SelectedItem = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
-            Find(Of Button)(view, "exportByType").PerformClick()
-            Assert.Equal("The action was successful.", Find(Of Label)(view, "message").Text)
-            AssertShows(PdfText(Path.Combine(work, "C:", "Exported", "PortableDoc.pdf")))
+            For Each format As CrystalDecisions.Shared.ExportFormatType In {CrystalDecisions.Shared.ExportFormatType.PortableDocFormat,
+                    CrystalDecisions.Shared.ExportFormatType.Excel, CrystalDecisions.Shared.ExportFormatType.HTML40}
+                Find(Of ComboBox)(view, "exportTypesList").SelectedItem = format
+                Find(Of Button)(view, "exportByType").PerformClick()
+                Assert.Equal("The action was successful.", Find(Of Label)(view, "message").Text)
+            Next
+            AssertShows(PdfText(Path.Combine(exported, "PortableDoc.pdf")))
+            AssertShows(File.ReadAllText(Path.Combine(exported, "Excel.xls")).Replace(vbTab, ": "))
+            Dim html As String = File.ReadAllText(Path.Combine(exported, "Html40Folder", "html40.html"))
+            AssertShows(Net.WebUtility.HtmlDecode(Text.RegularExpressions.Regex.Replace(html.Replace("</th><td>", ": "), "<[^>]+>", "")))
         Finally
             Environment.CurrentDirectory = here
             view.Close()
-            Process.Start("rm", "-r " & work).WaitForExit()
+            Directory.Delete(work, True)
         End Try
     End Sub
 
@@ -221,7 +227,8 @@ Public Class ReportJobsTests
         db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Northside Food Bank')")
         db.Exec("INSERT INTO tblReport (ReportID, FileName, Description) VALUES (1, 'rptSales.rpt', 'Monthly Sales')")
         File.WriteAllLines(Path.Combine(reports, "rptSales.rpt"), {"Title=Sales", "Author=Report Designer", "Formula={tblOrder.PickedUp} = 1", "Table=tblOrder",
-            "Subreport=Lines", "Parameter=MinQty|NumberParameter|Smallest quantity|1", "Parameter=Region|StringParameter|Region|South", "Table=tblOrderDet"})
+            "Subreport=Lines", "Parameter=MinQty|NumberParameter|Smallest quantity|1", "Parameter=Region|StringParameter|Region|South", "Table=tblOrderDet",
+            "Formula={tblOrderDet.Qty} > 0", "Subreport=Gifts", "Table=tblLog", "Formula={tblLog.LogType} = 'IN'"})
     End Sub
 
     Private Shared Function Sales(ByVal outputType As String, Optional ByVal destination As String = "", Optional ByVal copies As Integer = 0) As ComTest
@@ -229,11 +236,13 @@ Public Class ReportJobsTests
             .Copies = copies, .SelectSQL = "{tblOrder.AgencyID} = 5", .FriendlySelectSQL = "Agency is Northside Pantry", .Parameters = "MinQty=3" & Chr(255) & "Region=North"}
     End Function
 
-    ''' <summary>What the run set on rptSales.rpt: title from tblReport, author from tblFoodBank, comments, formula, parameters.</summary>
+    ''' <summary>What the run set on rptSales.rpt: title from tblReport, author from tblFoodBank, comments, formula, parameters; the subreports as they were.</summary>
     Private Shared Sub AssertShows(ByVal rendering As String)
         Dim lines As IEnumerable(Of String) = rendering.Split({vbCr, vbLf, vbFormFeed}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim())
         For Each line As String In {"Title: Monthly Sales", "Author: Northside Food Bank", "Comments: Agency is Northside Pantry",
-                                    "Record selection formula: {tblOrder.PickedUp} = 1 AND {tblOrder.AgencyID} = 5", "Parameter Lines.MinQty: 3", "Parameter Lines.Region: North"}
+                                    "Record selection formula: {tblOrder.PickedUp} = 1 AND {tblOrder.AgencyID} = 5", "Parameter Lines.MinQty: 3", "Parameter Lines.Region: North",
+                                    "Subreport Lines record selection formula: {tblOrderDet.Qty} > 0", "Subreport Lines table: tblOrderDet",
+                                    "Subreport Gifts record selection formula: {tblLog.LogType} = 'IN'", "Subreport Gifts table: tblLog"}
             Assert.Contains(line, lines)
         Next
     End Sub

@@ -82,7 +82,7 @@ Friend Class frmViewReport
         ' over; only the two HTML methods set FormatOptions again.
         myExportOptions.FormatOptions = Nothing
         If Not System.IO.Directory.Exists(exportPath) Then
-            System.IO.Directory.CreateDirectory(exportPath)
+            System.IO.Directory.CreateDirectory(exportPath.Replace("\", System.IO.Path.DirectorySeparatorChar))
         End If
     End Sub
 

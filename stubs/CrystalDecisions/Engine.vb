@@ -63,7 +63,9 @@ Namespace CrystalDecisions.CrystalReports.Engine
             _FileName = fileName
         End Sub
 
+        ' A subreport that OpenSubreport handed out stays in its main report as it was set up.
         Public Sub Close()
+            If Name <> "" Then Return
             _FileName = ""
             RecordSelectionFormula = ""
             _SummaryInfo = New SummaryInfo
@@ -164,7 +166,8 @@ Namespace CrystalDecisions.CrystalReports.Engine
             Dim html = TryCast(ExportOptions.FormatOptions, HTMLFormatOptions)
             Dim disk = TryCast(ExportOptions.DestinationOptions, DiskFileDestinationOptions)
             If html IsNot Nothing AndAlso (ExportOptions.ExportFormatType = ExportFormatType.HTML32 OrElse ExportOptions.ExportFormatType = ExportFormatType.HTML40) Then
-                Directory.CreateDirectory(html.HTMLBaseFolderName)
+                ' Made as the write will look for it: under Mono "\" separates folders in a file's path but not in a new relative folder's name.
+                Directory.CreateDirectory(html.HTMLBaseFolderName.Replace("\"c, Path.DirectorySeparatorChar))
                 ExportToDisk(ExportOptions.ExportFormatType, Path.Combine(html.HTMLBaseFolderName, html.HTMLFileName))
             ElseIf disk IsNot Nothing AndAlso disk.DiskFileName <> "" Then
                 ExportToDisk(ExportOptions.ExportFormatType, disk.DiskFileName)
