@@ -145,7 +145,7 @@ Public Class GridJobsTests
                                        f.Controls.OfType(Of TextBox).First().Text = "br"
                                        f.AcceptButton.PerformClick()
                                    End Sub)
-        dialogs.Answer = Function(text) DialogResult.No
+        dialogs.Answer = Function(text) If(dialogs.Messages.Count = 1, DialogResult.Yes, DialogResult.No)
         Host(Agencies)
         Press(Keys.Control Or Keys.A)
         Assert.Equal(4, grid.Selected.Rows.Count)
@@ -154,13 +154,13 @@ Public Class GridJobsTests
         Assert.Equal(9, control.passID)
         MouseAt(0, 1, True)
         Dim found As New List(Of String)
-        For i = 1 To 3
+        For i = 1 To 5 ' at the end, Yes searches again from the top and No stays
             Press(Keys.Control Or Keys.F)
             found.Add(grid.ActiveRow.Cells("AgencyName").Value & " " & grid.ActiveRow.Appearance.BackColor.Name)
         Next
-        Assert.Equal({"Bread Bank Yellow", "Brook Shelter Yellow", "Brook Shelter Yellow"}, found)
-        Assert.Equal({"Find What?", "Find What?", "Find What?"}, prompts)
-        Assert.Equal({"Do you want to start from the top? "}, dialogs.Messages)
+        Assert.Equal({"Bread Bank Yellow", "Brook Shelter Yellow", "Bread Bank Yellow", "Brook Shelter Yellow", "Brook Shelter Yellow"}, found)
+        Assert.Equal(Enumerable.Repeat("Find What?", 5), prompts)
+        Assert.Equal({"Do you want to start from the top? ", "Do you want to start from the top? "}, dialogs.Messages)
     End Sub
 
     <Fact>

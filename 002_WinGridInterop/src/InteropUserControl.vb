@@ -1477,6 +1477,7 @@ Err_Executed:
             End If
             strLastSearchString = strSearch
 
+            Dim linReply As Long
             Do
                 UltraGrid1.Focus()
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1512,7 +1513,6 @@ Err_Executed:
                     ' At the last sibling, the user chooses whether to start again from the top.
                     If rowSelected.HasNextSibling(True) = False Then
                         System.Windows.Forms.Cursor.Current = Cursors.Default
-                        Dim linReply As Long
                         linReply = MsgBox("Do you want to start from the top? ", MsgBoxStyle.YesNo + MsgBoxStyle.Question)
                         If linReply = vbYes Then
                             rowSelected = UltraGrid1.GetRow(0)
@@ -1533,9 +1533,8 @@ Err_Executed:
                     End If
 
                 Loop
-                Exit Do
 
-            Loop
+            Loop While linReply = vbYes
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Else
             ' Other Ctrl or Alt combinations only refocus the grid and return, so they never reach
