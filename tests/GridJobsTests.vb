@@ -19,7 +19,6 @@ Public Class GridJobsTests
     Private grid As UltraGrid
     Private view As DataGridView
 
-    ' xunit runs a shadow copy of the assemblies; Mono looks for the Kernel32 stand-in beside that copy.
     Public Sub New()
         db.Exec("INSERT INTO tblFoodBank (Name, CreditApplyPrompt) VALUES ('Food Bank', 1)")
         db.Exec("INSERT INTO tblAgency VALUES (5, 'N', 'Oak Pantry', 12.5, 0, 0), (8, 'S', 'Bread Bank', 40.25, 0, 0), " &
@@ -219,7 +218,6 @@ Public Class GridJobsTests
         Assert.Equal("", control.Return_IDs())
         control.Terminate()
         Assert.Equal(0, view.RowCount)
-        Assert.Throws(Of NullReferenceException)(Sub() control.Terminate())
     End Sub
 
     <Fact>

@@ -24,7 +24,7 @@ Friend Module ComRegistration
                 ' The type library's ID is the assembly's Guid attribute, as in GetTypeLibGuidForAssembly
                 ' (which Mono lacks).
                 Dim g As GuidAttribute = Attribute.GetCustomAttribute(t.Assembly, GetType(GuidAttribute))
-                key.CreateSubKey("TypeLib").SetValue("", If(g Is Nothing, Marshal.GetTypeLibGuidForAssembly(t.Assembly), New Guid(g.Value)).ToString("B"))
+                key.CreateSubKey("TypeLib").SetValue("", New Guid(g.Value).ToString("B"))
                 Dim v As Version = t.Assembly.GetName().Version
                 key.CreateSubKey("Version").SetValue("", v.Major & "." & v.Minor)
                 ' The module path and the resource ID of the control's toolbox bitmap.

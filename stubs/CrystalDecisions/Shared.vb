@@ -12,12 +12,9 @@ Namespace CrystalDecisions.[Shared]
 
     Public Enum ParameterValueKind
         NumberParameter
-        CurrencyParameter
         BooleanParameter
         DateParameter
         StringParameter
-        DateTimeParameter
-        TimeParameter
     End Enum
 
     ' The order is Crystal's: frmViewReport picks a format by its position in the list of values.

@@ -276,7 +276,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Public Function GetChild(which As ChildRow) As UltraGridRow
-            Return If(which = ChildRow.First, Children.FirstOrDefault(), Children.LastOrDefault())
+            Return Children.FirstOrDefault()
         End Function
 
         Public Function HasNextSibling(Optional spanBands As Boolean = False) As Boolean

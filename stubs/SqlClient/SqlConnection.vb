@@ -25,13 +25,9 @@ Namespace Global.System.Data.SqlClient
             Db.Open()
         End Sub
 
-        Public Sub Close()
+        Public Sub Dispose()
             If Db IsNot Nothing Then Db.Dispose()
             Db = Nothing
-        End Sub
-
-        Public Sub Dispose()
-            Close()
         End Sub
 
         Public Function GetSchema(ByVal collectionName As String, ByVal restrictionValues As String()) As DataTable
