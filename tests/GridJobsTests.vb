@@ -123,7 +123,9 @@ Public Class GridJobsTests
         Assert.Equal({SystemColors.MenuHighlight, Color.Empty, Color.Empty}, {"AgencyRef", "AgencyName", "Balance"}.Select(Function(k) grid.DisplayLayout.Bands(0).Columns(k).Header.Appearance.BackColor))
         MouseAt(-1, Column("AgencyName"), True) ' sorts by name, then Balance's header is dragged before it
         Raise("OnMouseDown", MouseAt(-1, Column("Balance"), False))
+        Dialogs.WaitFor(Function() False, 1) ' the header is held while the view repaints
         Raise("OnMouseUp", MouseAt(-1, Column("AgencyName"), False))
+        Assert.True(HeadersOnScreenAreCurrent())
         Dim filtered = {"Balance|AgencyName|AgencyRef", 3.75D.ToString("c") & "|Brook Shelter|N", 12.5D.ToString("c") & "|Oak Pantry|N"}
         Assert.Equal(filtered, Shown())
         Assert.True(IO.File.Exists(IO.Path.Combine(files, "Agencies3.ugd")))
@@ -271,6 +273,23 @@ Public Class GridJobsTests
             From r In view.Rows.Cast(Of DataGridViewRow) Select String.Join("|", cols.Select(Function(c) view(c.Index, r.Index).FormattedValue))).ToArray()
     End Function
 
+    ' Whether the view's headers on the screen stay as they are when the view is made to repaint, i.e. none shown is stale.
+    Private Function HeadersOnScreenAreCurrent() As Boolean
+        Dialogs.WaitFor(Function() False, 1)
+        Dim before = HeaderPixels()
+        view.Refresh()
+        Application.DoEvents()
+        Return HeaderPixels().SequenceEqual(before)
+    End Function
+
+    Private Function HeaderPixels() As Color()
+        Dim size As New Size(view.RowHeadersWidth + view.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).Sum(Function(c) c.Width), view.ColumnHeadersHeight)
+        Using screen As New Bitmap(size.Width, size.Height), g = Graphics.FromImage(screen)
+            g.CopyFromScreen(view.PointToScreen(Point.Empty), Point.Empty, size)
+            Return (From i In Enumerable.Range(0, size.Width * size.Height) Select screen.GetPixel(i Mod size.Width, i \ size.Width)).ToArray()
+        End Using
+    End Function
+
     Private Sub Raise(ByVal method As String, ByVal e As EventArgs, Optional ByVal target As Control = Nothing)
         FormSteps.Raise(If(target, view), method, e)
         Application.DoEvents()
@@ -317,8 +336,10 @@ Public Class GridJobsTests
     ' A right click on the column's header opens the grid's filter list; the value is chosen there.
     Private Sub FilterBy(ByVal key As String, ByVal value As String)
         MouseAt(-1, Column(key), True, MouseButtons.Right)
-        view.ContextMenuStrip.Show(view, MouseAt(-1, Column(key), False).Location)
-        Choose(view.ContextMenuStrip.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = value))
+        Dim menu = view.ContextMenuStrip
+        menu.Show(view, MouseAt(-1, Column(key), False).Location)
+        Choose(menu.Items.Cast(Of ToolStripItem).First(Function(i) i.Text = value))
+        menu.Close()
     End Sub
 
     Private Function OpenMenu() As ToolStripItem()

@@ -132,6 +132,7 @@ Public Class ReportManagerTests
                                       Next
                                       Click(f, "cmdOK")
                                       seen.Add(CStr(f.Visible))
+                                      ClickHeader(grid, "Description")
                                       f.Size = New Size(720, 640)
                                       f.Close()
                                   End Sub)
@@ -147,15 +148,18 @@ Public Class ReportManagerTests
         Dim folder = IO.Path.Combine(Environment.GetEnvironmentVariable("APPDATA"), GetType(ComTest).Assembly.GetCustomAttribute(Of AssemblyCompanyAttribute)().Company, "clsReportInterface", "tester")
         Assert.Contains("Key=""Description""", IO.File.ReadAllText(IO.Path.Combine(folder, "Reports.ugd")))
         Assert.True(IO.File.Exists(IO.Path.Combine(folder, "Tables.ugd")) AndAlso IO.File.Exists(IO.Path.Combine(folder, "Fields.ugd")))
-        Dim reopened As Size
+        Dim reopened As Size, sorted As String = ""
         Using d As New Dialogs
             d.OnForm("frmReport", Sub(f)
                                       reopened = f.Size
+                                      Find(Of ComboBox)(f, "cmbReports").SelectedValue = "Finance"
+                                      sorted = Descriptions(Find(Of UltraGrid)(f, "DataGridReports"))
                                       f.Close()
                                   End Sub)
             host.Execute_Report()
         End Using
         Assert.Equal(New Size(720, 640), reopened)
+        Assert.Equal("Budget,Ledger", sorted)
     End Sub
 
     <Fact>
@@ -368,9 +372,19 @@ Public Class ReportManagerTests
         Return IO.File.ReadAllText(IO.Path.Combine(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), printer & "-1.txt"))
     End Function
 
+    ' What the grid's window shows in the column, row by row.
     Private Shared Function Descriptions(ByVal grid As UltraGrid, Optional ByVal column As String = "Description") As String
-        Return String.Join(",", grid.Rows.Select(Function(r) r.Cells(column).Value))
+        Return String.Join(",", CType(grid.Controls(0), DataGridView).Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(column).FormattedValue))
     End Function
+
+    ' A left click on the column's header, which sorts by it.
+    Private Shared Sub ClickHeader(ByVal grid As UltraGrid, ByVal column As String)
+        Dim view = CType(grid.Controls(0), DataGridView)
+        Dim r = view.GetCellDisplayRectangle(view.Columns(column).Index, -1, False)
+        For Each method In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+            Raise(view, method, New MouseEventArgs(MouseButtons.Left, 1, r.X + 4, r.Y + 4, 0))
+        Next
+    End Sub
 
     ' What a user's double-click on a row does: the row becomes active, then the grid's view reports the double-click.
     Private Shared Sub DoubleClick(ByVal grid As UltraGrid, ByVal row As UltraGridRow)

@@ -47,12 +47,15 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
-        ' Takes a DataTable, a DataSet (its first table) or a BindingSource over either.
+        ' Takes a DataTable, a DataSet (its first table) or a BindingSource over either. A rebind (not one after
+        ' Nothing) keeps the column settings of the columns whose keys are still there.
         Public Property DataSource As Object
             Get
                 Return source
             End Get
             Set(value As Object)
+                Dim kept As New MemoryStream
+                If source IsNot Nothing Then DisplayLayout.Save(kept)
                 source = value
                 Dim data = If(TypeOf value Is BindingSource, CType(value, BindingSource).DataSource, value)
                 Dim table = If(TypeOf data Is DataSet, CType(data, DataSet).Tables.Cast(Of DataTable).FirstOrDefault(), TryCast(data, DataTable))
@@ -67,6 +70,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     AddBand(table, Nothing, Nothing)
                     AddRows(DisplayLayout.Bands(0), table.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted), Rows)
                     view.Columns.AddRange(DisplayLayout.Bands(0).Columns.Select(Function(c) c.View).ToArray())
+                    kept.Position = 0
+                    If kept.Length > 0 Then DisplayLayout.Load(kept)
                     RaiseEvent InitializeLayout(Me, New InitializeLayoutEventArgs(DisplayLayout))
                 End If
                 ShowRows()
@@ -323,6 +328,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Next
             ShowActive()
             busy = False
+            view.Invalidate()
         End Sub
 
         Private Sub filterMenu_Closed(sender As Object, e As ToolStripDropDownClosedEventArgs) Handles filterMenu.Closed
