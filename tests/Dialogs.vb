@@ -76,4 +76,18 @@ Public Module FormSteps
     Public Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
         target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
     End Sub
+
+    ''' <summary>The mouse over a cell of the view (row -1: the column's header); with click, pressed there with the button.</summary>
+    Public Function MouseAt(ByVal view As DataGridView, ByVal row As Integer, ByVal col As Integer, ByVal click As Boolean, Optional ByVal button As MouseButtons = MouseButtons.Left) As MouseEventArgs
+        Dim r = If(row < 0, view.GetCellDisplayRectangle(col, -1, False), view.GetCellDisplayRectangle(col, row, False))
+        Dim e As New MouseEventArgs(button, 1, r.X + 4, r.Y + 4, 0)
+        Cursor.Position = view.PointToScreen(e.Location)
+        If click Then
+            For Each method In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
+                Raise(view, method, e)
+                Application.DoEvents()
+            Next
+        End If
+        Return e
+    End Function
 End Module

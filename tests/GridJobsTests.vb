@@ -300,17 +300,8 @@ Public Class GridJobsTests
         Raise("OnItemClicked", New ToolStripItemClickedEventArgs(item), item.Owner)
     End Sub
 
-    ' The mouse over a cell (row -1: the column's header), pressed with the left or right button.
     Private Function MouseAt(ByVal row As Integer, ByVal col As Integer, ByVal click As Boolean, Optional ByVal button As MouseButtons = MouseButtons.Left) As MouseEventArgs
-        Dim r = If(row < 0, view.GetCellDisplayRectangle(col, -1, False), view.GetCellDisplayRectangle(col, row, False))
-        Dim e As New MouseEventArgs(button, 1, r.X + 4, r.Y + 4, 0)
-        Cursor.Position = view.PointToScreen(e.Location)
-        If click Then
-            Raise("OnMouseDown", e)
-            Raise("OnMouseClick", e)
-            Raise("OnMouseUp", e)
-        End If
-        Return e
+        Return FormSteps.MouseAt(view, row, col, click, button)
     End Function
 
     Private Sub DoubleClick(ByVal row As Integer)

@@ -380,10 +380,7 @@ Public Class ReportManagerTests
     ' A left click on the column's header, which sorts by it.
     Private Shared Sub ClickHeader(ByVal grid As UltraGrid, ByVal column As String)
         Dim view = CType(grid.Controls(0), DataGridView)
-        Dim r = view.GetCellDisplayRectangle(view.Columns(column).Index, -1, False)
-        For Each method In {"OnMouseDown", "OnMouseClick", "OnMouseUp"}
-            Raise(view, method, New MouseEventArgs(MouseButtons.Left, 1, r.X + 4, r.Y + 4, 0))
-        Next
+        MouseAt(view, -1, view.Columns(column).Index, True)
     End Sub
 
     ' What a user's double-click on a row does: the row becomes active, then the grid's view reports the double-click.
