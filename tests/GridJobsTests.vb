@@ -32,8 +32,8 @@ Public Class GridJobsTests
     <Fact>
     Public Sub LoadShowsTheQueryRowsReadOnlyWithIDsHiddenAndFormats()
         db.Exec("INSERT INTO tblOrder (OrderID, OrderRef, AgencyID, PickupDate, SumSFee) VALUES (1, 'P-1', 5, '2024-03-07 14:30:00', 12.5), (2, 'P-2', 8, '2024-04-01 09:00:00', 7.25)")
-        Host("SELECT OrderID, OrderRef AS [Pallet ID], AgencyID, PickupDate, SumSFee FROM tblOrder ORDER BY OrderID", "OrderID", "Orders", "Orders")
-        Assert.Equal({"Pallet ID|PickupDate|SumSFee", "P-1|03/07/2024|" & 12.5D.ToString("c"), "P-2|04/01/2024|" & 7.25D.ToString("c")}, Shown())
+        Host("SELECT OrderID, OrderRef AS [Pallet ID], AgencyID, PickupDate, SumSFee AS [$] FROM tblOrder ORDER BY OrderID", "OrderID", "Orders", "Orders")
+        Assert.Equal({"Pallet ID|PickupDate|$", "P-1|03/07/2024|" & 12.5D.ToString("c"), "P-2|04/01/2024|" & 7.25D.ToString("c")}, Shown())
         With grid.DisplayLayout.Override
             Assert.Equal({Infragistics.Win.DefaultableBoolean.False, Infragistics.Win.DefaultableBoolean.False, Infragistics.Win.DefaultableBoolean.True}, {.AllowUpdate, .AllowDelete, .AllowRowFiltering})
             Assert.Equal(HeaderClickAction.SortMulti, .HeaderClickAction)
@@ -131,7 +131,9 @@ Public Class GridJobsTests
         Assert.True(IO.File.Exists(IO.Path.Combine(files, "Agencies3.ugd")))
         control.InitializeDataGridView(Agencies)
         Assert.Equal(filtered, Shown())
-        CType(control.Controls.Find("cmdAction", True)(0), Button).PerformClick()
+        Dim clear = CType(control.Controls.Find("cmdAction", True)(0), Button)
+        Assert.True(control.ClientRectangle.Contains(clear.Bounds)) ' in sight with the control at the top of its form
+        clear.PerformClick()
         Assert.Equal(Color.Empty, grid.DisplayLayout.Bands(0).Columns("AgencyRef").Header.Appearance.BackColor)
         control.InitializeDataGridView(Agencies)
         Assert.Equal({"Apple Hub", "Bread Bank", "Brook Shelter", "Oak Pantry"}, Shown().Skip(1).Select(Function(r) r.Split("|"c)(1)))
@@ -206,6 +208,9 @@ Public Class GridJobsTests
     <Fact>
     Public Sub PublicCallsWorkOnTheLoadedGrid()
         Host(Agencies)
+        Dim before = DatabaseHandles()
+        control.InitializeDataGridView(Agencies)
+        Assert.Equal(before, DatabaseHandles()) ' a reload closes the connections it replaces
         control.SelectAll()
         Assert.Equal(4, grid.Selected.Rows.Count)
         FilterBy("AgencyRef", "S")
@@ -220,6 +225,7 @@ Public Class GridJobsTests
         Assert.Equal("", control.Return_IDs())
         control.Terminate()
         Assert.Equal(0, view.RowCount)
+        Assert.Equal(0, DatabaseHandles())
     End Sub
 
     <Fact>
@@ -265,6 +271,13 @@ Public Class GridJobsTests
         grid = CType(control.Controls.Find("UltraGrid1", True)(0), UltraGrid)
         view = CType(grid.Controls(0), DataGridView)
     End Sub
+
+    ' The files this process holds open that are the database.
+    Private Function DatabaseHandles() As Integer
+        Using find = Process.Start(New ProcessStartInfo("find", "/proc/" & Process.GetCurrentProcess().Id & "/fd -lname " & db.Path) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return find.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+        End Using
+    End Function
 
     ' What the window shows: the visible headers, then each row's visible cells, in display order.
     Private Function Shown() As String()

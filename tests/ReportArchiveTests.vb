@@ -104,7 +104,7 @@ Public Class ReportArchiveTests
         Using dialogs As New Dialogs
             Dim report As ComTest = NewReport("rptAgencyInvoice.rpt", "Export")
             report.OutputDestination = destination
-            report.SelectSQL = "{tblOrder.OrderID} = 10 OR {tblOrder.OrderID} = 11"
+            report.SelectSQL = "{tblOrder.OrderID} <= 11"
             report.Execute_Report()
             Assert.Empty(dialogs.Messages)
         End Using
@@ -116,7 +116,8 @@ Public Class ReportArchiveTests
             Assert.Equal({"Invoice", "Agency", doc("EntityRef") & ".PDF", "PDF", "Adobe Acrobat", user},
                          {doc("WebDocumentType"), doc("EntityType"), doc("FileName"), doc("FileExtension"), doc("FileType"), doc("UserName")})
             Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(userFolder, doc("FileName"))), CType(doc("BinaryData"), Byte()))
-            Assert.Contains("tblOrder.OrderID} = 10 OR", PdfText(CType(doc("BinaryData"), Byte())))
+            ' Each archived PDF is narrowed to its own order.
+            Assert.Contains("\({tblOrder.OrderID} <= 11\) AND {tblOrder.OrderID} = " & CStr(doc("EntityRef")).Substring(1) & ")", PdfText(CType(doc("BinaryData"), Byte())))
         Next
     End Sub
 
@@ -135,6 +136,7 @@ Public Class ReportArchiveTests
         Assert.Equal({"Receipt", "L101", "8", "Donor", "L101.PDF"},
                      {doc("WebDocumentType"), doc("EntityRef"), CStr(doc("EntityID")), doc("EntityType"), doc("FileName")})
         Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(userFolder, "L101.PDF")), CType(doc("BinaryData"), Byte()))
+        Assert.Contains("\({tblLog.LogID} = 101\) AND {tblLog.LogID} = 101)", PdfText(CType(doc("BinaryData"), Byte())))
     End Sub
 
     <Fact>
@@ -203,6 +205,12 @@ Public Class ReportArchiveTests
             RunDaldatec(dialogs, file)
             Assert.Equal(expected, WorkRows("RecordType, OrderID, PeriodReceiptDV, CurrentDV", file))
             Assert.Equal({Notice}, dialogs.Messages)
+            ' A step that fails is shown and ends the run: nothing is printed.
+            db.Exec("DROP TABLE tblOrderPayments")
+            Dim printed As Integer = IO.Directory.GetFiles(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), user & "-*.txt").Length
+            Assert.ThrowsAny(Of Exception)(Sub() RunDaldatec(dialogs, file))
+            Assert.Contains("no such table: tblOrderPayments", dialogs.Messages.Last())
+            Assert.Equal(printed, IO.Directory.GetFiles(Environment.GetEnvironmentVariable("CRYSTAL_PRINT_DIR"), user & "-*.txt").Length)
         End Using
     End Sub
 
@@ -210,6 +218,11 @@ Public Class ReportArchiveTests
     Public Sub InventoryRecapWorkFileBalancesAroundThePeriod()
         Const file As String = "rptInventoryTransactionRecap.rpt"
         AddInventory()
+        ' Not this report's: another user's and another report's work rows, and a change after the period to
+        ' an order confirmed in it that was not made after confirmation.
+        db.Exec("INSERT INTO tblInventoryReports (UserName, RecordDescription, RecordType, WarehouseID, ProductID) VALUES " &
+                "('other', ?, '6) Total Ending Balance', 2, 600), (?, 'rptOther.rpt', '6) Total Ending Balance', 3, 700)", file, user)
+        db.Exec("INSERT INTO tblOrderDetAudit VALUES (1, 1000, '2024-02-10 00:00:00', 0, 3, 2, 36, 24, 0, 0, 0, 0)")
         Using dialogs As New Dialogs
             Assert.Contains("Record selection formula: {tblInventoryReports.UserName} = '" & user & "'", RunDaldatec(dialogs, file, Chr(255) & "PickupDate=True"))
             Assert.Equal({Notice}, dialogs.Messages)

@@ -50,9 +50,10 @@ Public Class ReportJobsTests
         File.WriteAllBytes(Path.Combine(docs, "contract.pdf"), bytes)
         File.WriteAllBytes(Path.Combine(docs, "note.doc"), New Byte(99) {})
         File.WriteAllText(Path.Combine(docs, "readme.txt"), "not a document")
-        ' A fresh user's My.Settings: Mono keeps them under ~/.local/share across runs, where a deleted folder would break Load.
-        Dim settings As Object = GetType(ComTest).Assembly.GetType("clsReportInterface.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        CType(settings, Configuration.ApplicationSettingsBase).Reset()
+        ' A fresh user's My.Settings, whose saved folder has been deleted since: the list starts where it is.
+        Dim settings = CType(GetType(ComTest).Assembly.GetType("clsReportInterface.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings.Reset()
+        settings("DirImport") = Path.Combine(work, "gone")
         Dim title As String = Nothing, listed As String() = Nothing, size As Size, folder As String = Nothing
         Run(AddDocument(), "frmDragDrop", Sub(f)
                                               title = f.Text
@@ -126,6 +127,16 @@ Public Class ReportJobsTests
         Assert.Equal({added}, ReportDet())
         Assert.Empty(Run(Stock(txt)))
         Assert.Equal({added}, ReportDet())
+        ' A copy that no method can load is tried three times over, then the user is told.
+        File.WriteAllText(Path.Combine(custom, "rptStock.rpt"), "not a report")
+        Using dialogs As New Dialogs
+            Dim report As ComTest = Stock(txt)
+            report.ConnectionString = db.ConnectionString
+            report.ReportLocation = reports
+            report.CustomReportLocation = custom
+            Assert.ThrowsAny(Of Exception)(Sub() report.Execute_Report())
+            Assert.Equal({"We are not able to open rptStock.rpt!"}, dialogs.Messages)
+        End Using
     End Sub
 
     Private Shared Function Stock(ByVal destination As String) As ComTest
@@ -157,6 +168,11 @@ Public Class ReportJobsTests
             AssertShows(File.ReadAllText(Path.Combine(exported, "Excel.xls")).Replace(vbTab, ": "))
             Dim html As String = File.ReadAllText(Path.Combine(exported, "Html40Folder", "html40.html"))
             AssertShows(Net.WebUtility.HtmlDecode(Text.RegularExpressions.Regex.Replace(html.Replace("</th><td>", ": "), "<[^>]+>", "")))
+            ' The report lies below the type list, the button and the message, which stay in sight.
+            For Each name As String In {"exportTypesList", "exportByType", "message"}
+                Dim c As Control = Find(Of Control)(view, name)
+                Assert.Same(c, view.GetChildAtPoint(New Point(c.Left + c.Width \ 2, c.Top + c.Height \ 2)))
+            Next
         Finally
             Environment.CurrentDirectory = here
             view.Close()
@@ -177,7 +193,9 @@ Public Class ReportJobsTests
             Assert.Equal(report.ConfirmationMessage, Find(Of Label)(confirm, "Label1").Text)
             Find(Of Button)(confirm, If(yes, "Button1", "Button2")).PerformClick()
             Assert.Equal(yes, report.ConfirmationResult)
-            Assert.True(Dialogs.WaitFor(Function() Application.OpenForms.Count = 0))
+            ' Only the prompt closes: the report stays on screen.
+            Assert.True(Dialogs.WaitFor(Function() confirm.IsDisposed))
+            OpenForm("frmViewReport").Close()
         Next
     End Sub
 
@@ -192,6 +210,11 @@ Public Class ReportJobsTests
             .SelectSQL = "{tblOrder.AgencyID} = 5", .FriendlySelectSQL = "Agency is Northside Pantry", .Parameters = "MinQty=3" & Chr(255) & "Region=North"}
         Assert.Same(info, host.Get_Report_Stuff(info))
         AssertShows(PdfText(pdf))
+        ' With no destination, the file named in the output options.
+        info.OutputDestination = ""
+        info.OutputOptions = "DiskFileName" & Chr(254) & Path.Combine(work, "options.pdf")
+        host.Get_Report_Stuff(info)
+        AssertShows(PdfText(Path.Combine(work, "options.pdf")))
         Dim picker As New Report_Stuff With {.Application = "Daldatec", .UserID = "analyst", .ReportGroup = "Finance", .SQLConn = host.SQLConn}
         Dim shown As Report_Stuff = Nothing
         Using dialogs As New Dialogs
@@ -220,6 +243,7 @@ Public Class ReportJobsTests
             at = Array.FindIndex(lines, at + 1, Function(l) l.Contains(": " & stepLine))
             Assert.True(at >= 0, stepLine)
         Next
+        Assert.DoesNotContain("password", File.ReadAllText(log), StringComparison.OrdinalIgnoreCase)
         Assert.All(lines, Sub(l) Assert.Matches("^\d\d/\d\d/\d{4} \d\d:\d\d:\d\d [AP]M: ", l))
     End Sub
 

@@ -101,9 +101,10 @@ Public Class ReportManagerTests
         db.Exec("INSERT INTO tblFoodBank (Name) VALUES ('Lakeside Food Bank')")
         db.Exec("INSERT INTO tblReportGroup VALUES ('Agency', 1), ('Finance', 1), ('Hidden', 0), ('INTERNAL', 1)")
         db.Exec("INSERT INTO tblReport VALUES (1, 'rptAgencyList.rpt', 'Agency List', 'Agency', NULL), (2, 'rptLedger.rpt', 'Ledger', 'Finance', 'by month'), " &
-                "(3, 'rptBudget.rpt', 'Budget', 'Finance', NULL), (4, 'rptSecret.rpt', 'Secret', 'INTERNAL', NULL)")
+                "(3, 'rptBudget.rpt', 'Budget', 'Finance', NULL), (4, 'rptSecret.rpt', 'Secret', 'INTERNAL', NULL), (5, 'rptNotes.rpt', NULL, 'Finance', NULL)")
         db.Exec("INSERT INTO tblMyReports VALUES (1, 'rptAgencyList.rpt', 'tester', 'Agency List')")
         WriteReport("rptLedger.rpt", "Title=Ledger file")
+        WriteReport("rptNotes.rpt", "Title=Notes")
         Dim host = NewHost("", "", "Agency", "Daldatec")
         host.OutputDestination = printer
         host.Copies = 1
@@ -120,6 +121,12 @@ Public Class ReportManagerTests
                                       Click(f, "cmdShowMyReports")
                                       seen.Add(Descriptions(grid))
                                       combo.SelectedValue = "Finance"
+                                      DoubleClick(grid, grid.Rows(1)) ' Budget's file is missing: the user is told and can go on
+                                      seen.Add(grid.Enabled & "/" & (f.Cursor Is Cursors.Arrow))
+                                      DoubleClick(grid, grid.Rows(2)) ' a report with no description
+                                      Click(f, "cmdMyReports")
+                                      seen.Add(String.Join(",", db.Table("SELECT FileName || '=' || Description FROM tblMyReports WHERE UserName = 'tester' ORDER BY FileName").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+                                      Click(f, "cmdMyReports")
                                       DoubleClick(grid, grid.Rows(0))
                                       For i = 1 To 2
                                           myReports.Add(Find(Of Control)(f, "cmdMyReports").Text)
@@ -139,7 +146,8 @@ Public Class ReportManagerTests
             host.Execute_Report()
         End Using
 
-        Assert.Equal({"**My Reports,Agency,Finance", "Agency List", "Ledger,Budget", "FileName,Description,Comment", "Agency List", "True"}, seen)
+        Assert.Equal({"**My Reports,Agency,Finance", "Agency List", "Ledger,Budget,", "FileName,Description,Comment", "Agency List", "True/True",
+                      "rptAgencyList.rpt=Agency List,rptNotes.rpt=", "True"}, seen)
         Assert.Equal({"Add Report to MyReports", "rptAgencyList.rpt,rptLedger.rpt", "Remove Report from MyReports", "rptAgencyList.rpt"}, myReports)
         Assert.Equal({"Export", "Print", "Preview", "Print"}, captions)
         Dim printed = PrintedText()
@@ -159,7 +167,7 @@ Public Class ReportManagerTests
             host.Execute_Report()
         End Using
         Assert.Equal(New Size(720, 640), reopened)
-        Assert.Equal("Budget,Ledger", sorted)
+        Assert.Equal(",Budget,Ledger", sorted)
     End Sub
 
     <Fact>
@@ -179,6 +187,9 @@ Public Class ReportManagerTests
                                       seen.Add(String.Join(",", values.Items.Cast(Of DataRowView).Select(Function(r) r("Label") & "=" & r("Value"))))
                                       values.SelectedValue = "B2"
                                       Click(f, "cmdAddValue")
+                                      Find(Of Control)(f, "cmbOperator").Text = "Does Not Equal"
+                                      values.SelectedValue = "A1"
+                                      Click(f, "cmdAddValue")
                                       seen.Add(Descriptions(Find(Of UltraGrid)(f, "DataGridField"), "FriendlyFieldValue"))
                                       Click(f, "cmdSaveTableSelect")
                                       seen.Add(Descriptions(tables, "Field Selection"))
@@ -191,13 +202,13 @@ Public Class ReportManagerTests
 
         Assert.Equal({"Agencies.Agency Ref,Agencies.Balance,Agencies.Gets Statements",
                       "Does Not Equal,Equals,Greater Than,Greater Than or Equals,Less Than,Less Than or Equals",
-                      "Bread Basket=B2,Soup Kitchen=A1", "Bread Basket", "Agencies: Agency Ref is Bread Basket,,"}, seen)
+                      "Bread Basket=B2,Soup Kitchen=A1", "Bread Basket,Soup Kitchen", "Agencies: Agency Ref is NOT Soup Kitchen,,"}, seen)
         Dim selection = db.Table("SELECT SelectSQL, FriendlySelectSQL FROM tblTableSelect").Rows.Cast(Of DataRow).Single()
-        Assert.Equal(" (({tblAgency.AgencyRef}='B2'))", selection(0))
-        Assert.Equal("Agencies: Agency Ref is Bread Basket", selection(1))
+        Assert.Equal(" (({tblAgency.AgencyRef}='B2')) AND ({tblAgency.AgencyRef}<>'A1')", selection(0))
+        Assert.Equal("Agencies: Agency Ref is Bread Basket AND Agencies: Agency Ref is NOT Soup Kitchen", selection(1))
         Dim exported = IO.File.ReadAllLines(host.OutputDestination)
-        Assert.Contains("Record selection formula" & vbTab & "{tblAgency.AgencyID} > 0 AND  (({tblAgency.AgencyRef}='B2'))", exported)
-        Assert.Contains("Comments" & vbTab & "Agencies: Agency Ref is Bread Basket", exported)
+        Assert.Contains("Record selection formula" & vbTab & "{tblAgency.AgencyID} > 0 AND  (({tblAgency.AgencyRef}='B2')) AND ({tblAgency.AgencyRef}<>'A1')", exported)
+        Assert.Contains("Comments" & vbTab & "Agencies: Agency Ref is Bread Basket AND Agencies: Agency Ref is NOT Soup Kitchen", exported)
     End Sub
 
     <Fact>

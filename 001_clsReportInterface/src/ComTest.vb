@@ -136,11 +136,11 @@ Partial Public Class ComTest
             ' connection string even if ConnectionString has changed since.
             If .SQLConn.State <> ConnectionState.Open Then
                 .SQLConn.ConnectionString = .ConnectionStringParsed
-                Debug_to_Log("About to open SQL Connection with '" & .ConnectionStringParsed & "'", objReportData)
+                Debug_to_Log("About to open SQL Connection with '" & Hide_Password(.ConnectionStringParsed) & "'", objReportData)
                 .SQLConn.Open()
-                Debug_to_Log("We opened SQL Connection with '" & .ConnectionStringParsed & "'", objReportData)
+                Debug_to_Log("We opened SQL Connection with '" & Hide_Password(.ConnectionStringParsed) & "'", objReportData)
             Else
-                Debug_to_Log("SQL Connections is already open as '" & .SQLConn.ConnectionString & "'", objReportData)
+                Debug_to_Log("SQL Connections is already open as '" & Hide_Password(.SQLConn.ConnectionString) & "'", objReportData)
             End If
             ' "initial load" matches in any letter case; the method returns before skip_delete, so
             ' nothing is destroyed. A null OutputType makes ToLower throw, which the empty Catch
@@ -800,7 +800,7 @@ skip_delete:
 
     ''' <summary>
     ''' Creates and disposes a throwaway report document; if construction fails, On Error sends
-    ''' control to L0.
+    ''' control to L0, which tells the user.
     ''' </summary>
     Public Sub Test_Crystal()
         On Error GoTo L0
@@ -808,7 +808,7 @@ skip_delete:
         new_report.Dispose()
         Exit Sub
 L0:
-        Stop
+        Bad_Crystal()
     End Sub
 
     ''' <summary>
@@ -873,16 +873,16 @@ L0:
                 End If
                 Debug_to_Log("About to write to '" & strFileName & "'", WebDocument.Report_Info)
                 ' FileMode.Create overwrites any existing file of the same name.
-                Dim objWriter As New System.IO.FileStream(strFileName, _
+                ' The stream is closed at End Using, before opening, even when the write fails, so
+                ' the written bytes are flushed and the file handle is released.
+                Using objWriter As New System.IO.FileStream(strFileName, _
                                           System.IO.FileMode.Create, _
                                               System.IO.FileAccess.Write)
-                Dim barrOutput() As Byte
-                ' The column value must hold a byte array; it is converted implicitly from Object.
-                barrOutput = dr.Item("BinaryData")
-                objWriter.Write(barrOutput, 0, barrOutput.Length)
-                ' The stream is closed before opening, so the written bytes are flushed and the
-                ' file handle is released.
-                objWriter.Close()
+                    Dim barrOutput() As Byte
+                    ' The column value must hold a byte array; it is converted implicitly from Object.
+                    barrOutput = dr.Item("BinaryData")
+                    objWriter.Write(barrOutput, 0, barrOutput.Length)
+                End Using
                 Debug_to_Log("Wrote '" & strFileName & "'", WebDocument.Report_Info)
                 Dim strFilePath As String = ""
                 strFilePath = strFileName

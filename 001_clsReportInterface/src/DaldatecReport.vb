@@ -31,7 +31,8 @@ Module DaldatecReport
         Dim ds3 As DataSet
         Dim dr3 As DataRow
         Dim i_Counter2 As Long
-
+        ' A failing step closes the progress window before its error goes on to the caller.
+        On Error GoTo Close_Wait
 
         dsData = New DataSet
         dsData2 = New DataSet
@@ -639,8 +640,8 @@ Module DaldatecReport
                           "FROM tblOrderDetAudit INNER JOIN tblOrderDet " & _
                           "ON tblOrderDetAudit.OrderDetID = tblOrderDet.OrderDetID INNER JOIN " & _
                           "tblOrder ON tblOrder.OrderID = tblOrderDet.OrderID " & _
-                          "WHERE (tblOrderDetAudit.ChangeDate > " & strEndDate & " AND tblOrder.ConfirmedDate > " & strBegDate & " AND tblOrder.ConfirmedDate <= " & strEndDate & ") OR " & _
-                                 "      (tblOrderDetAudit.ChangeDate > " & strBegDate & " AND tblOrderDetAudit.ChangeDate <= " & strEndDate & " AND tblOrder.ConfirmedDate <= " & strBegDate & ") " & _
+                          "WHERE ((tblOrderDetAudit.ChangeDate > " & strEndDate & " AND tblOrder.ConfirmedDate > " & strBegDate & " AND tblOrder.ConfirmedDate <= " & strEndDate & ") OR " & _
+                                 "      (tblOrderDetAudit.ChangeDate > " & strBegDate & " AND tblOrderDetAudit.ChangeDate <= " & strEndDate & " AND tblOrder.ConfirmedDate <= " & strBegDate & ")) " & _
                           " AND tblOrderDetAudit.AfterConfirmed <> 0  " & _
                           "GROUP BY tblOrderDetAudit.OrderDetAuditID, tblOrder.WarehouseID, tblOrderDet.ProductID, tblOrderDetAudit.ChangeDate"
                 ' Runs the change-order statement that files audit changes under '2) Total
@@ -857,14 +858,14 @@ Module DaldatecReport
                 frmWait.lblProgress.Text = "Calculating no activity inventory for the period..."
                 frmWait.Refresh()
                 ' Adds an empty '1) Total Receipts' row, holding only the warehouse and product
-                ' keys, for each distinct pair already in the table. Every product then shows each
-                ' category even with no activity. These rows run after both balance steps, so they
-                ' never enter the balance arithmetic.
+                ' keys, for each distinct pair in this user's rows of this report. Every product
+                ' then shows each category even with no activity. These rows run after both balance
+                ' steps, so they never enter the balance arithmetic.
                 strSQL = "INSERT INTO tblInventoryReports (UserName, RecordDescription, RecordType, WarehouseID, " &
                                   "ProductID) " &
                               "SELECT DISTINCT '" & strUserID & "', '" & strReportFile & "', " &
                                   "'1) Total Receipts', tblInventoryReports.WarehouseID, tblInventoryReports.ProductID " &
-                                  "FROM tblInventoryReports "
+                                  "FROM tblInventoryReports WHERE UserName = '" & strUserID & "' AND RecordDescription = '" & strReportFile & "'"
                 Call Execute_SQL(strSQL, Report_Info)
                 ' Empty '2) Total Distributions' row per warehouse and product pair, so a product
                 ' with no shipments still shows the category.
@@ -872,7 +873,7 @@ Module DaldatecReport
                                   "ProductID) " &
                               "SELECT DISTINCT '" & strUserID & "', '" & strReportFile & "', " &
                                   "'2) Total Distributions', tblInventoryReports.WarehouseID, tblInventoryReports.ProductID " &
-                                  "FROM tblInventoryReports "
+                                  "FROM tblInventoryReports WHERE UserName = '" & strUserID & "' AND RecordDescription = '" & strReportFile & "'"
                 Call Execute_SQL(strSQL, Report_Info)
                 ' Empty '3) Total Positive Adjustments' row per pair. Its value columns are left
                 ' unset, as in the other filler rows.
@@ -880,7 +881,7 @@ Module DaldatecReport
                                   "ProductID) " &
                               "SELECT DISTINCT '" & strUserID & "', '" & strReportFile & "', " &
                                   "'3) Total Positive Adjustments', tblInventoryReports.WarehouseID, tblInventoryReports.ProductID " &
-                                  "FROM tblInventoryReports "
+                                  "FROM tblInventoryReports WHERE UserName = '" & strUserID & "' AND RecordDescription = '" & strReportFile & "'"
                 Call Execute_SQL(strSQL, Report_Info)
                 ' Empty '4) Total Negative Adjustments' row per pair, filled the same way as the
                 ' categories above.
@@ -888,7 +889,7 @@ Module DaldatecReport
                                   "ProductID) " &
                               "SELECT DISTINCT '" & strUserID & "', '" & strReportFile & "', " &
                                   "'4) Total Negative Adjustments', tblInventoryReports.WarehouseID, tblInventoryReports.ProductID " &
-                                  "FROM tblInventoryReports "
+                                  "FROM tblInventoryReports WHERE UserName = '" & strUserID & "' AND RecordDescription = '" & strReportFile & "'"
                 Call Execute_SQL(strSQL, Report_Info)
                 ' Empty '5) Total Transfers/Transforms In/Out' row per pair, so the transfer
                 ' category appears for every product.
@@ -896,7 +897,7 @@ Module DaldatecReport
                                   "ProductID) " &
                               "SELECT DISTINCT '" & strUserID & "', '" & strReportFile & "', " &
                                   "'5) Total Transfers/Transforms In/Out', tblInventoryReports.WarehouseID, tblInventoryReports.ProductID " &
-                                  "FROM tblInventoryReports "
+                                  "FROM tblInventoryReports WHERE UserName = '" & strUserID & "' AND RecordDescription = '" & strReportFile & "'"
                 Call Execute_SQL(strSQL, Report_Info)
                 ' Empty '6) Total Ending Balance' row per pair. Products that already have a
                 ' computed '6)' row receive this keys-only row alongside it.
@@ -904,7 +905,7 @@ Module DaldatecReport
                                   "ProductID) " &
                               "SELECT DISTINCT '" & strUserID & "', '" & strReportFile & "', " &
                                   "'6) Total Ending Balance', tblInventoryReports.WarehouseID, tblInventoryReports.ProductID " &
-                                  "FROM tblInventoryReports "
+                                  "FROM tblInventoryReports WHERE UserName = '" & strUserID & "' AND RecordDescription = '" & strReportFile & "'"
                 Call Execute_SQL(strSQL, Report_Info)
                 '*******************************************************************************************************************************
                 frmWait.Dispose()
@@ -1006,14 +1007,15 @@ Module DaldatecReport
                     Call Get_Dataset(ds2, strSQL, Report_Info)
                     For Each dr2 In ds2.Tables(0).Rows
                         ' One INSERT per warehouse and product row, with the values written into
-                        ' the text. Every SUM has an ELSE 0 branch and each group has at least one
-                        ' row, so none of the four values is NULL.
+                        ' the text (Str writes a decimal point whatever the regional settings).
+                        ' Every SUM has an ELSE 0 branch and each group has at least one row, so
+                        ' none of the four values is NULL.
                         strSQL = "INSERT INTO tblInventoryReports (UserName, RecordDescription, WarehouseID, ProductID, " & _
                             "PriorShipQty, PriorShipLBS, PeriodShipQty, PeriodShipLBS) " & _
                         "VALUES ('" & strUserID & "', '" & strReportFile & "', " & _
                         dr2("WarehouseID") & ", " & dr2("ProductID") & ", " & _
-                        dr2("PriorShipQty") & ", " & dr2("PriorShipLBS") & ", " & _
-                        dr2("PeriodShipQty") & ", " & dr2("PeriodShipLBS") & ")"
+                        Str(dr2("PriorShipQty")) & ", " & Str(dr2("PriorShipLBS")) & ", " & _
+                        Str(dr2("PeriodShipQty")) & ", " & Str(dr2("PeriodShipLBS")) & ")"
                         Call Execute_SQL(strSQL, Report_Info)
                     Next dr2
                     ds2.Dispose()
@@ -1112,8 +1114,8 @@ Module DaldatecReport
                             "PriorShipQty, PriorShipLBS, PeriodShipQty, PeriodShipLBS) " & _
                         "VALUES ('" & strUserID & "', '" & strReportFile & "', " & _
                         dr2("WarehouseID") & ", " & dr2("LogID") & ", " & dr2("ProductID") & ", " & _
-                        dr2("PriorShipQty") & ", " & dr2("PriorShipLBS") & ", " & _
-                        dr2("PeriodShipQty") & ", " & dr2("PeriodShipLBS") & ")"
+                        Str(dr2("PriorShipQty")) & ", " & Str(dr2("PriorShipLBS")) & ", " & _
+                        Str(dr2("PeriodShipQty")) & ", " & Str(dr2("PeriodShipLBS")) & ")"
                         Call Execute_SQL(strSQL, Report_Info)
                     Next dr2
                     ds2.Dispose()
@@ -1131,24 +1133,29 @@ Module DaldatecReport
         dsData2.Dispose()
         cnnADO.Dispose()
         GC.Collect()
+        Exit Sub
 
+Close_Wait:
+        Dim exStep As Exception = Err.GetException()
+        If Not frmWait Is Nothing Then frmWait.Dispose()
+        On Error GoTo 0
+        Throw exStep
     End Sub
     ''' <summary>
-    ''' Returns a quoted SQL literal, either 'yyyy-MM-dd' or 'yyyy-MM-dd &lt;time&gt;'. The time
-    ''' part comes from Format's "Long time" pattern, which follows the current regional settings.
-    ''' So the exact time text, including whether it is 12- or 24-hour, depends on the machine. The
-    ''' inventory and receivable branches wrap the timed form in CONVERT style 102.
+    ''' Returns a quoted SQL literal, either 'yyyy-MM-dd' or 'yyyy-MM-dd HH:mm:ss', whatever the
+    ''' regional settings. The inventory and receivable branches wrap the timed form in CONVERT
+    ''' style 102.
     ''' </summary>
     Public Function SQLDate(ByVal dateIn As DateTime, ByVal IncludeTime As Boolean) As String
         'strDate returns YYYY-MM-DD HH:MM:SS in SQL server format.
-        '   Hours are in standard (not military) time.
+        '   Hours are in 24-hour time.
         'dateIn is the date to be converted to SQL
         'IncludeTime (boolean) is whether to include time, false just returns "YYYY-MM-DD"
 
         If Not IncludeTime Then
             SQLDate = "'" & Format(dateIn, "yyyy-MM-dd") & "'"
         Else
-            SQLDate = "'" & Format(dateIn, "yyyy-MM-dd") & " " & Format(dateIn, "Long time") & "'"
+            SQLDate = "'" & dateIn.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         End If
 
     End Function
@@ -1164,9 +1171,9 @@ Module DaldatecReport
         Dim booMessage As Boolean
         Dim result As MsgBoxResult
         'enter data into the registry
-        rkSub = Registry.CurrentUser.CreateSubKey("Daldatec")
-        rkSub = Registry.CurrentUser.CreateSubKey("Daldatec\" & ReportInfo.UserID)
-        rkSub = Registry.CurrentUser.CreateSubKey("Daldatec\" & ReportInfo.UserID & "\" & ReportInfo.ReportName)
+        Registry.CurrentUser.CreateSubKey("Daldatec").Close()
+        Registry.CurrentUser.CreateSubKey("Daldatec\" & ReportInfo.UserID).Close()
+        Registry.CurrentUser.CreateSubKey("Daldatec\" & ReportInfo.UserID & "\" & ReportInfo.ReportName).Close()
         ' Reopened writable, because SetValue below needs write access to this key.
         rkSub = Registry.CurrentUser.OpenSubKey("Daldatec\" & ReportInfo.UserID & "\" & ReportInfo.ReportName, True)
         Try
@@ -1191,6 +1198,7 @@ Module DaldatecReport
                 rkSub.SetValue("WorkFileMessageHide", True)
             End If
         End If
+        rkSub.Close()
 
 
     End Sub

@@ -24,15 +24,14 @@ Public Class frmConfirm
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
         This_Report.ConfirmationResult = True
-        ' Application.Exit closes every open form and ends the message loops on the thread, not
-        ' only this dialog.
-        Application.Exit()
+        ' Only this prompt closes; the host's other forms stay open.
+        Me.Close()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 
         This_Report.ConfirmationResult = False
-        Application.Exit()
+        Me.Close()
     End Sub
 
     Private Sub frmConfirm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -74,14 +74,19 @@ Public Class frmDragDrop
         Me.Size = My.Settings.DialogSize
         ' Replaces the pattern set in the designer with a semicolon-separated list.
         FileListBox1.Pattern = "*.pdf;*.doc;*.xls;*.jpg;*.gif;*.tif;*.docx;*.xlsx"
-        ' Empty saved values are skipped, keeping the list's default drive and folder.
-        If My.Settings.DriveImport > "" Then
-            DriveListBox1.Drive = My.Settings.DriveImport
-        End If
+        ' Empty saved values are skipped, keeping the list's default drive and folder; so is a
+        ' saved drive or folder that is no longer there.
+        Try
+            If My.Settings.DriveImport > "" Then
+                DriveListBox1.Drive = My.Settings.DriveImport
+            End If
 
-        If My.Settings.DirImport > "" Then
-            DirListBox1.Path = My.Settings.DirImport
-        End If
+            If My.Settings.DirImport > "" Then
+                DirListBox1.Path = My.Settings.DirImport
+            End If
+        Catch ex As Exception
+
+        End Try
         gstrUserPath = Environ("APPDATA") & "\" & My.Application.Info.CompanyName & "\" & My.Application.Info.AssemblyName & "\" & WebDocument.Report_Info.UserID
         ' Table and key column both come from EntityType: for EntityType "Client" and EntityID 7
         ' this builds "Select top 1 * from tblClient Where ClientID=7".

@@ -505,8 +505,8 @@ Partial Public Class frmReport
                 "order by agencyref"
                 Dim temp_time As DateTime = Now()
                 Get_Dataset(dsAgency, strSQL, Report_Info)
-                ' Answering No leaves the handler before any export.
-                If MsgBox("Are you sure you want to export statements for " & dsAgency.Tables(0).Rows.Count & " agencies?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, vbNullString) = vbNo Then Exit Sub
+                ' Answering No gives the cursor back and leaves the handler before any export.
+                If MsgBox("Are you sure you want to export statements for " & dsAgency.Tables(0).Rows.Count & " agencies?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, vbNullString) = vbNo Then Me.Cursor = Cursors.Arrow : Exit Sub
 
                 Dim wda As New WebDocument_Stuff
                 ' One progress step per agency, so the bar ends full when the loop finishes.

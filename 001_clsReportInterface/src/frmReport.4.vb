@@ -46,7 +46,7 @@ Find_Use:
 
             Next
         Catch ex As Exception
-
+            MsgBox("Unable to read report use info - " & strSQL)
         End Try
     End Sub
     Private Sub New_ReportOptionsID()
@@ -73,6 +73,7 @@ Find_Use:
                 lngReportOptionsID = dr("ReportOptionsID")
             Next
         Catch ex As Exception
+            MsgBox("Unable to read report options info - " & strSQL)
         End Try
 
     End Sub
@@ -154,7 +155,7 @@ Find_Use:
 
         ' The timestamp and friendly name are written to every tblReportUse row for this report,
         ' user and machine, not only the row with lngReportUseID.
-        strSQL = "Update tblReportUse set LastRun='" & Now() & "', FriendlyName='" & Replace(txtReportUseFriendlyName.Text, "'", "''") & "' where ReportID=" & lngReportID & " AND UserID='" & Replace(Report_Info.UserID, "'", "''") & "' AND MachineName='" & Replace(strMachineName, "'", "''") & "'"
+        strSQL = "Update tblReportUse set LastRun=" & SQLDate(Now(), True) & ", FriendlyName='" & Replace(txtReportUseFriendlyName.Text, "'", "''") & "' where ReportID=" & lngReportID & " AND UserID='" & Replace(Report_Info.UserID, "'", "''") & "' AND MachineName='" & Replace(strMachineName, "'", "''") & "'"
         Execute_SQL(strSQL, Report_Info)
 
         ' Report_Info carries the parameter string and report name onward. A blank report name is
@@ -172,9 +173,10 @@ Find_Use:
         If Not booInMyReports Then
 
             Dim strSQL As String
-            ' Appending "" turns a null FileName cell into an empty string before quotes are
-            ' doubled. The report's ID, file name and description come from the active grid row.
-            strSQL = "Insert into tblMyReports (ReportID, FileName,UserName,Description) Values(" & lngReportID & ",'" & Replace(DataGridReports.ActiveRow.Cells("FileName").Value & "", "'", "''") & "','" & Replace(Report_Info.UserID, "'", "''") & "','" & Replace(DataGridReports.ActiveRow.Cells("Description").Value, "'", "''") & "')"
+            ' Appending "" turns a null FileName or Description cell into an empty string before
+            ' quotes are doubled. The report's ID, file name and description come from the active
+            ' grid row.
+            strSQL = "Insert into tblMyReports (ReportID, FileName,UserName,Description) Values(" & lngReportID & ",'" & Replace(DataGridReports.ActiveRow.Cells("FileName").Value & "", "'", "''") & "','" & Replace(Report_Info.UserID, "'", "''") & "','" & Replace(DataGridReports.ActiveRow.Cells("Description").Value & "", "'", "''") & "')"
             Execute_SQL(strSQL, Report_Info)
 
             MsgBox(DataGridReports.ActiveRow.Cells("Description").Value & " Added to MyReports!")

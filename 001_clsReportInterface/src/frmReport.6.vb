@@ -126,7 +126,7 @@ Partial Public Class frmReport
             " Where ReportUseID=" & lngReportUseID & " AND TableID=" & lngTableID
         Execute_SQL(SQL, Report_Info)
         Update_TableSelect_SQL(Report_Info, lngTableSelectID)
-        txtFriendlyName.Text = cmbTableSelect.SelectedText
+        txtFriendlyName.Text = cmbTableSelectSaved.Text
         Populate_TableSelect_Form()
         Populate_Value_Controls()
         Build_SQL()
@@ -298,7 +298,7 @@ Partial Public Class frmReport
             booInMyReports = True
             cmdMyReports.Text = "Remove Report from MyReports"
         End If
-        lblReportName.Text = DataGridReports.ActiveRow.Cells("Description").Value
+        lblReportName.Text = DataGridReports.ActiveRow.Cells("Description").Value & ""
         lngReportUseID = 0
         SQL = "Select * from tblReportUse where 1=0"
         Find_ReportUseID()
@@ -392,7 +392,7 @@ Partial Public Class frmReport
             Populate_Grid_Combo()
         End If
         Build_SQL()
-        Me.Text = DataGridReports.ActiveRow.Cells("Description").Value
+        Me.Text = DataGridReports.ActiveRow.Cells("Description").Value & ""
 
         pnlOutput.Visible = True
         Me.Cursor = Cursors.Arrow
@@ -401,7 +401,7 @@ Partial Public Class frmReport
     End Sub
     ''' <summary>
     ''' The grid is disabled while the report loads so a second double-click cannot start another
-    ''' load. Every exception in this handler is discarded.
+    ''' load. An exception is shown, and the grid and cursor are given back.
     ''' </summary>
     Private Sub DataGridReports_DoubleClickRow(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.DoubleClickRowEventArgs) Handles DataGridReports.DoubleClickRow
         Try
@@ -432,6 +432,9 @@ Partial Public Class frmReport
             DataGridReports.Enabled = True
 
         Catch ex As Exception
+            DataGridReports.Enabled = True
+            Me.Cursor = Cursors.Arrow
+            MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub DataGridReports_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles DataGridReports.InitializeLayout

@@ -240,7 +240,7 @@ Partial Public Class frmReport
 
                 Catch ex As Exception
                     MsgBox(ex.Message & vbCrLf & ex.StackTrace)
-
+                    If Not istrFile Is Nothing Then istrFile.Close()
                 End Try
 
                 ' Runs after every load attempt, even a failed one, so any alternate row colour
@@ -250,9 +250,9 @@ Partial Public Class frmReport
                 If (Not (grid1.DisplayLayout Is Nothing)) Then
                     Try
 
-                        ' A file that cannot be opened ends the save quietly; errors while writing
-                        ' the layout are swallowed as well.
-                        istrFile = New FileStream(strFileName, FileMode.OpenOrCreate)
+                        ' An existing file is emptied first. A file that cannot be opened ends the
+                        ' save quietly; errors while writing the layout are swallowed as well.
+                        istrFile = New FileStream(strFileName, FileMode.Create)
 
                     Catch ex As Exception
                         Exit Sub
@@ -388,7 +388,7 @@ Partial Public Class frmReport
             ' This local hides the field of the same name, so the form's lngReportOptionsID is
             ' unchanged.
             Dim lngReportOptionsID As Long = cmbSavedOptionalParams.SelectedValue
-            Dim strSQL As String = "Update tblReportOptions set FriendlyName='***" & Replace(txtReportUseFriendlyName.Text, "'", "''") & "' where ReportOptionsID=" & lngReportOptionsID
+            Dim strSQL As String = "Update tblReportOptions set FriendlyName='***" & Replace(cmbSavedOptionalParams.Text, "'", "''") & "' where ReportOptionsID=" & lngReportOptionsID
             Execute_SQL(strSQL, Me.Report_Info)
             Display_Report_Options()
 

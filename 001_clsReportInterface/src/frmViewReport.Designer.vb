@@ -72,6 +72,7 @@ Partial Class frmViewReport
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(667, 457)
+        Me.Padding = New System.Windows.Forms.Padding(0, 29, 0, 0)
         Me.Controls.Add(Me.rptViewer)
         Me.Controls.Add(Me.message)
         Me.Controls.Add(Me.exportByType)

@@ -43,11 +43,21 @@ Module modDataHandler
 
     End Function
 
+    ''' <summary>
+    ''' The connection string as the log may show it: the same keys without the password.
+    ''' </summary>
+    Public Function Hide_Password(ByVal strConnectionString As String) As String
+        Dim objBuilder As New System.Data.Common.DbConnectionStringBuilder
+        objBuilder.ConnectionString = strConnectionString
+        objBuilder.Remove("Password")
+        Hide_Password = objBuilder.ConnectionString
+    End Function
+
 
     ''' <summary>
     ''' Runs a statement that returns no rows on Report_Info.SQLConn, which must already be open,
-    ''' with no command time limit. A failure is logged and shown in a message box but not passed
-    ''' on, so callers cannot tell it from success.
+    ''' with no command time limit. A failure is logged, shown in a message box and passed on to
+    ''' the caller.
     ''' </summary>
     Public Sub Execute_SQL(ByVal strSQL As String, ByVal Report_Info As Report_Stuff)
         Dim objCommand As SqlCommand
@@ -73,8 +83,8 @@ Module modDataHandler
             ' ** We had a problem executing the SQL.  Report the error.
             Debug_to_Log("Failed to execute SQL '" & strSQL & "'", Report_Info)
             MsgBox(ex.Message)
-            ' Leaving here skips the Dispose and GC.Collect below.
-            Exit Sub
+            ' Passing the error on skips the Dispose and GC.Collect below.
+            Throw
 
         End Try
 
@@ -86,10 +96,10 @@ Module modDataHandler
 
     ''' <summary>
     ''' Fills the caller's DataSet from a query. The rewrite is literal and case-sensitive: 'WHERE
-    ''' Active = True' becomes 'WHERE Active= 1', while 'Active=True' is left alone. Setting dsUse
-    ''' to Nothing changes only this ByVal parameter, so the caller keeps its DataSet.
+    ''' Active = True' becomes 'WHERE Active= 1', while 'Active=True' is left alone. On a failure
+    ''' the caller's DataSet is set to Nothing, which callers test for.
     ''' </summary>
-    Public Sub Get_Dataset(ByVal dsUse As DataSet, ByVal strSQL As String, ByVal Report_Info As Report_Stuff)
+    Public Sub Get_Dataset(ByRef dsUse As DataSet, ByVal strSQL As String, ByVal Report_Info As Report_Stuff)
         Dim objDataAdapter As SqlDataAdapter
 
         Debug_to_Log("About to get dataset '" & strSQL & "'", Report_Info)
@@ -104,9 +114,9 @@ Module modDataHandler
                 Try
                     objDataAdapter.Fill(dsUse)
                 Catch
-                    ' A fill failure is only shown here, so the 'Got dataset' line below is still
-                    ' logged.
+                    ' A fill failure is shown here, then logged by the Catch below.
                     MsgBox("We got data for '" & strSQL & "', but couldn't fill the objdataadapter")
+                    Throw
                 End Try
             Else
                 dsUse = Nothing

@@ -241,7 +241,8 @@ Module modReport
 
             blnLoaded = False
             lngTryCount = 0
-            Do Until blnLoaded
+            ' Three rounds of every load method, then the user is told.
+            Do Until blnLoaded Or lngTryCount = 3
                 lngTryCount = lngTryCount + 1
                 Try
                     Debug_to_Log("About to try to open " & strLoad & " by default method - Attempt # " & lngTryCount, Report_Info)
@@ -296,6 +297,7 @@ Module modReport
                     blnLoaded = False
                 End Try
             Loop
+            If Not blnLoaded Then MsgBox("We are not able to open " & Report_Info.ReportName & "!")
         Catch ex
 
         End Try
@@ -552,6 +554,9 @@ Module modReport
                 On Error Resume Next
                 If InStr(strParamArray(intCount), "=") > 0 Then
                     strParamSubArray = strParamArray(intCount).Split("=")
+                    ' Cleared first, so a name the report does not define sets nothing.
+                    ParamDef = Nothing
+                    ParamValues = Nothing
                     ParamDef = ParamDefs(strParamSubArray(0))
                     ParamValues = ParamDef.CurrentValues
                     parameter = New CrystalDecisions.Shared.ParameterDiscreteValue
@@ -796,7 +801,9 @@ Module modReport
                     Next
                     strPartWhereStatement = strPartWhereStatement & strValue
                     strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
-                    If strWhereStatement > "" Then strWhereStatement = strWhereStatement & " AND "
+                    If strWhereStatement > "" Then
+                        If Not blnLastTableOR Then strWhereStatement = strWhereStatement & " AND " Else strWhereStatement = strWhereStatement & " OR "
+                    End If
                     strWhereStatement = strWhereStatement & strPartWhereStatement
                     If strFullFriendlyWhereStatement > "" Then
                         If Not blnLastTableOR Then strFullFriendlyWhereStatement = strFullFriendlyWhereStatement & " AND " Else strFullFriendlyWhereStatement = strFullFriendlyWhereStatement & " OR "
@@ -936,7 +943,7 @@ Module modReport
                 strSQL = "Select * from tblTableSelectFieldDet where TableSelectID=" & lngTableSelectID & " AND FieldID=" & objRow2("TableFieldID") & " AND Operator='Does Not Equal' Order by FriendlyFieldValue"
                 Get_Dataset(objNoPurchaseMethodSet, strSQL, Report_Info)
                 If objNoPurchaseMethodSet.Tables(0).Rows.Count > 0 Then
-
+                    strPartWhereStatement = ""
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " is NOT "
                     strValue = ""
@@ -1062,7 +1069,7 @@ Module modReport
             strFilePath = Report_Info.OutputDestination
         Else
             For Each strThing In Report_Info.OutputOptions.Split(Chr(255))
-                If InStr("diskfilename", LCase(strThing), CompareMethod.Text) Then
+                If InStr(LCase(strThing), "diskfilename", CompareMethod.Text) Then
                     strFilePath = strThing.Split(Chr(254))(1)
                 End If
             Next
@@ -1138,6 +1145,7 @@ Module modReport
             Next
         Else
             MsgBox("Oops! Duplicate or missing Report File Name! - " & Report_Info.ReportName)
+            Exit Sub
         End If
         For Each ParamDefinition In Report_Info.ReportObject.DataDefinition.ParameterFields
             If ParamDefinition.reportname > "" Then
@@ -1242,8 +1250,8 @@ Module modReport
                 & Replace(System.IO.Path.GetExtension(WebDocument.FileName), ".", "") & "','" _
                 & Replace(WebDocument.EntityType, "'", "''") & "','" _
                 & Replace(Get_FileType(WebDocument.FileName), "'", "''") & "','" _
-                & Replace(WebDocument.Report_Info.UserID, "'", "''") & "','" _
-                & Now & "','" _
+                & Replace(WebDocument.Report_Info.UserID, "'", "''") & "'," _
+                & SQLDate(Now, True) & ",'" _
                 & Replace(WebDocument.Comment, "'", "''") & "',@BLOBValue)"
 
             comProduct = New System.Data.SqlClient.SqlCommand(strSQL, WebDocument.Report_Info.SQLConn)
@@ -1299,6 +1307,8 @@ Module modReport
             Dim objRowSet As System.Data.DataSet
             Dim objRow2 As DataRow
             Dim strFileName As String
+            ' Each archived PDF holds its own order or log: the formula is narrowed per row, then put back.
+            Dim strFormula As String = Report_Info.ReportObject.RecordSelectionFormula
             strWebDocumentType = ""
             Select Case LCase(Report_Info.ReportName)
                 Case "rptagencyinvoice.rpt", "rptcreditmemo.rpt", "rptorderhardcopy.rpt"
@@ -1310,6 +1320,7 @@ Module modReport
                     For Each objRow In objObjectSet.Tables(0).Rows
                         strFile = Environ("APPDATA") & "\" & My.Application.Info.CompanyName & "\" & My.Application.Info.AssemblyName & "\" & Report_Info.UserID & "\" & objRow("OrderRef") & ".PDF"
                         Debug_to_Log("About to export PDF for Order to " & strFile, Report_Info)
+                        Report_Info.ReportObject.RecordSelectionFormula = "(" & strFormula & ") AND {tblOrder.OrderID} = " & objRow("OrderID")
                         Report_Info.ReportObject.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, strFile)
                         Select Case LCase(Report_Info.ReportName)
                             Case "rptagencyinvoice.rpt"
@@ -1350,6 +1361,7 @@ Module modReport
                     Get_Dataset(objRowSet, strSQL, Report_Info)
                     For Each objRow2 In objRowSet.Tables(0).Rows
                         strFileName = Environ("APPDATA") & "\" & My.Application.Info.CompanyName & "\" & My.Application.Info.AssemblyName & "\" & Report_Info.UserID & "\" & objRow2("LogRef") & ".PDF"
+                        Report_Info.ReportObject.RecordSelectionFormula = "(" & strFormula & ") AND {tblLog.LogID} = " & objRow2("LogID")
                         Report_Info.ReportObject.ExportToDisk(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, strFileName)
                         objWebDoc.WebDocumentType = strWebDocumentType
                         objWebDoc.EntityRef = objRow2("LogRef")
@@ -1363,6 +1375,7 @@ Module modReport
                         Write_File_To_DB(objWebDoc)
                     Next
             End Select
+            Report_Info.ReportObject.RecordSelectionFormula = strFormula
         End If
 
     End Sub

@@ -441,7 +441,7 @@ Public Class InteropUserControl
         For Each Band In UltraGrid1.DisplayLayout.Bands
             For Each Column In Band.Columns
                 strCaption = Column.Header.Caption
-                If UCase(strCaption.Substring(strCaption.Length - 2, 2)) = "ID" And _
+                If UCase(Strings.Right(strCaption, 2)) = "ID" And _
                         UCase(strCaption) <> "PALLET ID" Then Column.Hidden = True
             Next Column
         Next Band
@@ -763,7 +763,7 @@ Err_Executed:
             If strGridName = "Replenish" Then
                 UltraGrid1.Refresh()
 
-                rowSelected = UltraGrid1.GetRow(1)
+                rowSelected = UltraGrid1.GetRow(0)
                 Do
                     rowSelected.Cells("ExtraColumn").Value = False
                     If rowSelected.Cells("Selected").Value = "Y" Then
@@ -1185,9 +1185,9 @@ Err_Executed:
             UltraGrid1.ActiveRow.Selected = True
         End If
 
-        ' Me.Top is the control's position in its host, so the button's Top depends on where the
-        ' host placed the control. For example, a control at Top 17 puts the button at 0.
-        cmdAction.Top = Me.Top - 17
+        ' The button keeps its designer place, 7 pixels below the control's top edge, wherever the
+        ' host placed the control.
+        cmdAction.Top = 7
         ' Keeps the button 10 pixels from the right edge. At the designer width, 741 - 81 - 10 =
         ' 650, which matches its designer X position.
         cmdAction.Left = Me.Width - cmdAction.Width - 10
@@ -1691,15 +1691,14 @@ Err_Executed:
 
     'Sub to Handle Mouse leave event
     Private Sub UltraGrid1_MouseLeaveElement(ByVal sender As Object, ByVal e As UIElementEventArgs) Handles UltraGrid1.MouseLeaveElement
-        ' Leaving a cell stops any pending tooltip and clears the tooltip text set on the
-        ' UserControl.
+        ' Leaving a cell stops any pending tooltip and clears the tooltip text set on the grid.
         Dim element As UIElement = e.Element
         If Not element.GetType().Equals(GetType(CellUIElement)) Then Exit Sub
 
         timer.Stop()
 
         If Not (tooltip Is Nothing) Then
-            tooltip.SetToolTip(Me, String.Empty)
+            tooltip.SetToolTip(UltraGrid1, String.Empty)
         End If
     End Sub
 
@@ -1773,7 +1772,7 @@ Err_Executed:
     ''' </summary>
     Private Sub InteropUserControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         On Error Resume Next
-        cmdAction.Top = Me.Top - 17
+        cmdAction.Top = 7
         cmdAction.Left = Me.Width - cmdAction.Width - 10
 
     End Sub

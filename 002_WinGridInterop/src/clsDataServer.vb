@@ -51,6 +51,8 @@ Public Class clsDataServer
         Application.DoEvents()
 
         gstrConnectSYS = strConnectionStr
+        ' A connection from an earlier call is closed before it is replaced.
+        If Not conMain Is Nothing Then conMain.Close()
         conMain = New ADODB.ConnectionClass
         conMain.ConnectionString = gstrConnectSYS
 
@@ -113,6 +115,7 @@ ErrorHandler:
 
     Public Sub Terminate()
 
+        If Not conMain Is Nothing Then conMain.Close()
         Finalize()
 
     End Sub

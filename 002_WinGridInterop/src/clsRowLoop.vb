@@ -45,6 +45,8 @@ ErrHand:
         On Error Resume Next
         Dim tmpRow As Infragistics.Win.UltraWinGrid.UltraGridRow
         tmpRow = Row
+        ' A grid with no rows has nothing to walk.
+        If tmpRow Is Nothing Then Exit Function
         Do
             ' When IgnoreHidden is set, hidden rows are skipped together with their children.
             If Not (IgnoreHidden And tmpRow.Hidden) Then
@@ -66,6 +68,8 @@ NoChildren:
             ' The walk stops at the last sibling; SpanBands decides whether siblings in other
             ' bands count.
             If Not tmpRow.HasNextSibling(SpanBands) Then Exit Function
+            ' An error a RowFound handler left is cleared, so only a failed step is seen below.
+            Err.Clear()
             tmpRow = tmpRow.GetSibling(Infragistics.Win.UltraWinGrid.SiblingRow.Next, SpanBands)
             ' A failed step to the next sibling ends the walk as if it had finished.
             If Err.Number <> 0 Then

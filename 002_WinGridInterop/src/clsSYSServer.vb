@@ -60,6 +60,8 @@ Public Class clsSYSServer
     ' Get path from registry
     strDBPath = GetSetting("NFBSDataServer", "Settings", "SYSDBPath", "")
     gstrConnectSYS = strDBPath
+    ' A connection from an earlier call is closed before it is replaced.
+    If Not conSYS Is Nothing Then conSYS.Close()
     conSYS = New Connection
     conSYS.ConnectionString = gstrConnectSYS
     ' ADO measures this timeout in seconds.
@@ -99,6 +101,7 @@ OpenCon_SYS_Err:
     For intCount = 1 To intFields
     Next intCount
     rstSYS.Update()
+    rstSYS.Close()
     PutRst = True
     Exit Function
 PutRst_Err:
@@ -172,6 +175,7 @@ Execute_SQL_Err:
   End Function
 
   Public Sub Terminate()
+        If Not conSYS Is Nothing Then conSYS.Close()
         Finalize()
     End Sub
 End Class

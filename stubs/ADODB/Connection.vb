@@ -10,6 +10,10 @@ Namespace Global.ADODB
             Sql = New System.Data.SqlClient.SqlConnection(ConnectionString)
             Sql.Open()
         End Sub
+
+        Public Sub Close()
+            Sql.Dispose()
+        End Sub
     End Class
 
     Public Class ConnectionClass

@@ -28,6 +28,10 @@ Namespace Global.ADODB
 
         Public Sub Update()
         End Sub
+
+        Public Sub Close()
+            Rows = New DataSet
+        End Sub
     End Class
 
     Public Class RecordsetClass

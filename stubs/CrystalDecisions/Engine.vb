@@ -10,15 +10,66 @@ Namespace CrystalDecisions.CrystalReports.Engine
     Public Class ReportDocument
         Implements IDisposable
         Public ReadOnly Property FileName As String = ""
-        Public Property RecordSelectionFormula As String = ""
-        Public ReadOnly Property SummaryInfo As New SummaryInfo
-        Public ReadOnly Property DataDefinition As New DataDefinition
-        Public ReadOnly Property Database As New Database
-        Public ReadOnly Property ReportDefinition As New ReportDefinition
-        Public ReadOnly Property PrintOptions As New PrintOptions
-        Public ReadOnly Property ExportOptions As New ExportOptions
+        Private Formula As String = ""
+        Private _SummaryInfo As New SummaryInfo
+        Private _DataDefinition As New DataDefinition
+        Private _Database As New Database
+        Private _ReportDefinition As New ReportDefinition
+        Private ReadOnly _PrintOptions As New PrintOptions
+        Private ReadOnly _ExportOptions As New ExportOptions
         Private Name As String = ""
         Private Connection As New ConnectionInfo
+
+        ' Like Crystal, no part of the report is given until a report file is loaded (a subreport comes loaded with its main report).
+        Private Function Loaded(Of T)(part As T) As T
+            If _FileName = "" AndAlso Name = "" Then Throw New InvalidOperationException("Invalid report file path.")
+            Return part
+        End Function
+
+        Public Property RecordSelectionFormula As String
+            Get
+                Return Loaded(Formula)
+            End Get
+            Set(value As String)
+                Formula = Loaded(value)
+            End Set
+        End Property
+
+        Public ReadOnly Property SummaryInfo As SummaryInfo
+            Get
+                Return Loaded(_SummaryInfo)
+            End Get
+        End Property
+
+        Public ReadOnly Property DataDefinition As DataDefinition
+            Get
+                Return Loaded(_DataDefinition)
+            End Get
+        End Property
+
+        Public ReadOnly Property Database As Database
+            Get
+                Return Loaded(_Database)
+            End Get
+        End Property
+
+        Public ReadOnly Property ReportDefinition As ReportDefinition
+            Get
+                Return Loaded(_ReportDefinition)
+            End Get
+        End Property
+
+        Public ReadOnly Property PrintOptions As PrintOptions
+            Get
+                Return Loaded(_PrintOptions)
+            End Get
+        End Property
+
+        Public ReadOnly Property ExportOptions As ExportOptions
+            Get
+                Return Loaded(_ExportOptions)
+            End Get
+        End Property
 
         ' A report file holds one "Key=Value" line each (blank lines and lines starting with ' are skipped):
         '   Title=, Author=, Comments=, Formula= (record selection formula), Table=<name>,
@@ -34,28 +85,28 @@ Namespace CrystalDecisions.CrystalReports.Engine
                 If eq < 1 Then Throw New InvalidDataException("Not a report file: " & fileName)
                 Dim value = line.Substring(eq + 1), parts = value.Split("|"c)
                 Select Case line.Substring(0, eq).Trim().ToLowerInvariant()
-                    Case "title" : target.SummaryInfo.ReportTitle = value
-                    Case "author" : target.SummaryInfo.ReportAuthor = value
-                    Case "comments" : target.SummaryInfo.ReportComments = value
-                    Case "formula" : target.RecordSelectionFormula = value
-                    Case "table" : target.Database.Tables.Add(New Table(value, target.Connection))
+                    Case "title" : target._SummaryInfo.ReportTitle = value
+                    Case "author" : target._SummaryInfo.ReportAuthor = value
+                    Case "comments" : target._SummaryInfo.ReportComments = value
+                    Case "formula" : target.Formula = value
+                    Case "table" : target._Database.Tables.Add(New Table(value, target.Connection))
                     Case "subreport"
                         target = New ReportDocument With {.Name = value}
-                        ReportDefinition.Sections(0).ReportObjects.Add(New SubreportObject(value, target))
+                        _ReportDefinition.Sections(0).ReportObjects.Add(New SubreportObject(value, target))
                     Case "parameter"
                         Dim p As New ParameterFieldDefinition(parts(0), target.Name,
                             CType([Enum].Parse(GetType(ParameterValueKind), parts(1), True), ParameterValueKind), parts(2))
                         For Each v In parts.Skip(3)
                             p.DefaultValues.Add(New ParameterDiscreteValue With {.Value = v})
                         Next
-                        target.DataDefinition.ParameterFields.Add(p)
-                        If target IsNot Me Then DataDefinition.ParameterFields.Add(p)
+                        target._DataDefinition.ParameterFields.Add(p)
+                        If target IsNot Me Then _DataDefinition.ParameterFields.Add(p)
                     Case "current"
                         Dim values As New ParameterValues
                         For Each v In parts.Skip(1)
                             values.Add(New ParameterDiscreteValue With {.Value = v})
                         Next
-                        target.DataDefinition.ParameterFields(parts(0)).ApplyCurrentValues(values)
+                        target._DataDefinition.ParameterFields(parts(0)).ApplyCurrentValues(values)
                     Case Else
                         Throw New InvalidDataException("Not a report file: " & fileName)
                 End Select
@@ -67,7 +118,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Public Sub Close()
             If Name <> "" Then Return
             _FileName = ""
-            RecordSelectionFormula = ""
+            Formula = ""
             _SummaryInfo = New SummaryInfo
             _DataDefinition = New DataDefinition
             _Database = New Database
