@@ -38,6 +38,7 @@ Partial Public Class ComTest
                 If .ShowDialog() = DialogResult.OK Then
                     Get_Report_Stuff = .Report_Info
                 End If
+                .Dispose()
             End With
         End If
     End Function
@@ -191,6 +192,7 @@ Partial Public Class ComTest
                         With f1
                             .WebDocument = objWebDocument
                             .ShowDialog()
+                            .Dispose()
                         End With
                         GoTo skip_delete
                     Case Else
@@ -315,6 +317,7 @@ Partial Public Class ComTest
                                 If .ShowDialog() = DialogResult.OK Then
                                     objReportData = .Report_Info
                                 End If
+                                .Dispose()
                             End With
                             ds1.Clear()
                             ds1.Dispose()
@@ -392,6 +395,7 @@ Partial Public Class ComTest
                             End If
 
                         Next
+                        f.Dispose()
                         ds.Clear()
                         ds.Dispose()
                         GC.Collect()
@@ -427,6 +431,7 @@ Partial Public Class ComTest
                 Else
                     Debug_to_Log("frmReportDialog failed!", objReportData)
                 End If
+                f.Dispose()
                 Debug_to_Log("Done with VB.NET procedure", objReportData)
             End If
         End With  ' if report name and output type are set or if
