@@ -1,7 +1,7 @@
 Module modReport
     Public Function Get_Report_Full_Path(ByVal Report_Info As Report_Stuff, _
                                          ByVal strReportName As String) As Object
-        Dim strReportFolder As Object = ""
+        Dim strReportPath As Object = ""
         Dim strBareName As String = "rpt"
         Dim strTempName As String
         Dim strMyFolder As String
@@ -40,7 +40,7 @@ Module modReport
             & "\" _
             & strReportName, strMyFolder & strTempName)
                 System.IO.File.SetAttributes(strMyFolder & strTempName, IO.FileAttributes.Normal)
-                strReportFolder = strMyFolder & strTempName
+                strReportPath = strMyFolder & strTempName
             Catch ex
 
             End Try
@@ -55,14 +55,14 @@ Module modReport
                & "\" _
                 & strReportName, strMyFolder & strTempName)
                     System.IO.File.SetAttributes(strMyFolder & strTempName, IO.FileAttributes.Normal)
-                    strReportFolder = strMyFolder & strTempName
+                    strReportPath = strMyFolder & strTempName
                 Catch ex
 
                 End Try
             End If
         End If
 
-        Get_Report_Full_Path = strReportFolder
+        Get_Report_Full_Path = strReportPath
     End Function
 
     Public Sub Process_Report(ByRef Report_Info As Report_Stuff, ByVal DoReLoad As Boolean)
@@ -105,7 +105,7 @@ Module modReport
 
         strParameters = Report_Info.Parameters
         ParamDefs = Report_Info.ReportObject.DataDefinition.ParameterFields
-        intParamCount = CType(Report_Info.ReportObject.DataDefinition.ParameterFields, CrystalDecisions.CrystalReports.Engine.FieldDefinitions).Count
+        intParamCount = Report_Info.ReportObject.DataDefinition.ParameterFields.Count
         If intParamCount = 1 Then
             If InStr(Report_Info.ReportObject.DataDefinition.ParameterFields(0).ParameterFieldName, ".", CompareMethod.Text) > 0 Then
                 intParamCount = 0
@@ -124,10 +124,10 @@ Module modReport
                     Report_Info.ReportObject.PrintOptions.PrinterName = prnDialog.PrinterSettings.PrinterName
                     Debug_to_Log("Printing to printer '" & Report_Info.ReportObject.PrintOptions.PrinterName & "'", Report_Info)
                     For intCopy = 1 To prnDialog.PrinterSettings.Copies
-                        Debug_to_Log("Printing copy " & CStr(intCopy) & " of " & CStr(CInt(prnDialog.PrinterSettings.Copies)), Report_Info)
+                        Debug_to_Log("Printing copy " & CStr(intCopy) & " of " & CStr(prnDialog.PrinterSettings.Copies), Report_Info)
                         Try
                             Report_Info.ReportObject.PrintToPrinter(1, True, 0, 0)
-                            Debug_to_Log("Successfully printed copy " & CStr(intCopy) & " of " & CStr(CInt(prnDialog.PrinterSettings.Copies)), Report_Info)
+                            Debug_to_Log("Successfully printed copy " & CStr(intCopy) & " of " & CStr(prnDialog.PrinterSettings.Copies), Report_Info)
                         Catch ex
                             MsgBox("Error printing this report!")
                             Debug_to_Log("Problem printing this report", Report_Info)
@@ -354,18 +354,18 @@ Module modReport
         Dim dtsWork As System.Data.DataSet
         Dim objRow As System.Data.DataRow
 
-        Dim strCompany As String
+        Dim strSelection As String
 
 
-        strCompany = ""
+        strSelection = ""
         If Report_info.SelectSQL > "" Then
-            strCompany = Report_info.SelectSQL
+            strSelection = Report_info.SelectSQL
         End If
         If Report_info.AutoSQL > "" Then
-            If strCompany > "" Then
-                strCompany = strCompany & " AND " & Report_info.AutoSQL
+            If strSelection > "" Then
+                strSelection = strSelection & " AND " & Report_info.AutoSQL
             Else
-                strCompany = Report_info.AutoSQL
+                strSelection = Report_info.AutoSQL
             End If
         End If
 
@@ -468,19 +468,19 @@ Module modReport
                 Next
             Next
 
-            strCompany = Report_info.SelectSQL
+            strSelection = Report_info.SelectSQL
             If Report_info.AutoSQL > "" Then
-                If strCompany > "" Then
-                    strCompany = strCompany & " AND " & Report_info.AutoSQL
+                If strSelection > "" Then
+                    strSelection = strSelection & " AND " & Report_info.AutoSQL
                 Else
-                    strCompany = Report_info.AutoSQL
+                    strSelection = Report_info.AutoSQL
                 End If
             End If
-            If Trim(strCompany) > "" Then
+            If Trim(strSelection) > "" Then
                 If Trim(Report_info.ReportObject.RecordSelectionFormula) = "" Then
-                    Report_info.ReportObject.RecordSelectionFormula = strCompany
+                    Report_info.ReportObject.RecordSelectionFormula = strSelection
                 Else
-                    Report_info.ReportObject.RecordSelectionFormula = Report_info.ReportObject.RecordSelectionFormula & " AND " & strCompany
+                    Report_info.ReportObject.RecordSelectionFormula = Report_info.ReportObject.RecordSelectionFormula & " AND " & strSelection
                 End If
             End If
 
@@ -542,7 +542,7 @@ Module modReport
 
         strParameters = Report_Info.Parameters
         ParamDefs = Report_Info.ReportObject.DataDefinition.ParameterFields
-        intParamCount = CType(Report_Info.ReportObject.DataDefinition.ParameterFields, CrystalDecisions.CrystalReports.Engine.FieldDefinitions).Count
+        intParamCount = Report_Info.ReportObject.DataDefinition.ParameterFields.Count
         If intParamCount = 1 Then
             If InStr(Report_Info.ReportObject.DataDefinition.ParameterFields(0).ParameterFieldName, ".", CompareMethod.Text) > 0 Then
                 intParamCount = 0
@@ -578,7 +578,7 @@ Module modReport
         Dim objTableFieldDataSet As System.Data.DataSet
         Dim objSelectionDataSet As Data.DataSet
         Dim objGreaterThanDataSet As Data.DataSet
-        Dim objNoPurchaseMethodSet As Data.DataSet
+        Dim objNotEqualDataSet As Data.DataSet
         Dim objDeleteRow As Object
         Dim objRow1 As System.Data.DataRow
         Dim objRow2 As System.Data.DataRow
@@ -596,7 +596,7 @@ Module modReport
         Dim strApost As String
         Dim blnLastTableOR As Boolean
         Dim strWherePrefix As String = ""
-        Dim strCurrentBaseTable As String
+        Dim strFriendlyValues As String
         Dim strValue As String
 
         ''Reset SelectSQL and FriendlySelect SQL
@@ -606,7 +606,7 @@ Module modReport
         strFriendlyWhereStatement = ""
         objTableDataSet = New System.Data.DataSet
         strValue = ""
-        strCurrentBaseTable = ""
+        strFriendlyValues = ""
         strQuote = ""
         strApost = "'"
 
@@ -683,9 +683,9 @@ Module modReport
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " is "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow3 In objSelectionDataSet.Tables(0).Rows
-                        If strCurrentBaseTable > "" Then strCurrentBaseTable = strCurrentBaseTable & " or "
+                        If strFriendlyValues > "" Then strFriendlyValues = strFriendlyValues & " or "
                         Select Case objRow2("FieldType").ToString.ToUpper
                             Case "COMBO", "NUMBER", "NUMERIC"
                                 If strPartWhereStatement > "" Then strPartWhereStatement = strPartWhereStatement & " OR "
@@ -697,7 +697,7 @@ Module modReport
                                 strValue = Replace(objRow3("FieldValue"), "'", "''")
                             Case Else
                         End Select
-                        strCurrentBaseTable = strCurrentBaseTable & objRow3("FriendlyFieldValue")
+                        strFriendlyValues = strFriendlyValues & objRow3("FriendlyFieldValue")
                     Next
                     Select Case objRow2("FieldType").ToString.ToUpper
                         Case "COMBO", "NUMBER", "NUMERIC"
@@ -708,7 +708,7 @@ Module modReport
                             strPartWhereStatement = strPartWhereStatement & " {" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}=" & strValue & ")"
                         Case Else
                     End Select
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then strWhereStatement = strWhereStatement & " AND "
                     strWhereStatement = strWhereStatement & strWherePrefix & strPartWhereStatement
                     If strFullFriendlyWhereStatement > "" Then strFullFriendlyWhereStatement = strFullFriendlyWhereStatement & " AND "
@@ -730,13 +730,13 @@ Module modReport
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " > "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow4 In objGreaterThanDataSet.Tables(0).Rows
                         strValue = strValue & strQuote & Replace(objRow4("FieldValue"), "'", "''") & strQuote
-                        strCurrentBaseTable = strCurrentBaseTable & objRow4("FriendlyFieldValue")
+                        strFriendlyValues = strFriendlyValues & objRow4("FriendlyFieldValue")
                     Next
                     strPartWhereStatement = strPartWhereStatement & strValue
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then
                         If Not blnLastTableOR Then strWhereStatement = strWhereStatement & " AND " Else strWhereStatement = strWhereStatement & " OR "
                     End If
@@ -762,13 +762,13 @@ Module modReport
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " >= "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow4 In objGreaterThanDataSet.Tables(0).Rows
                         strValue = strValue & strQuote & Replace(objRow4("FieldValue"), "'", "''") & strQuote
-                        strCurrentBaseTable = strCurrentBaseTable & objRow4("FriendlyFieldValue")
+                        strFriendlyValues = strFriendlyValues & objRow4("FriendlyFieldValue")
                     Next
                     strPartWhereStatement = strPartWhereStatement & strValue
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then
                         If Not blnLastTableOR Then strWhereStatement = strWhereStatement & " AND " Else strWhereStatement = strWhereStatement & " OR "
                     End If
@@ -794,13 +794,13 @@ Module modReport
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " < "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow4 In objGreaterThanDataSet.Tables(0).Rows
                         strValue = strValue & strQuote & Replace(objRow4("FieldValue"), "'", "''") & strQuote
-                        strCurrentBaseTable = strCurrentBaseTable & objRow4("FriendlyFieldValue")
+                        strFriendlyValues = strFriendlyValues & objRow4("FriendlyFieldValue")
                     Next
                     strPartWhereStatement = strPartWhereStatement & strValue
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then
                         If Not blnLastTableOR Then strWhereStatement = strWhereStatement & " AND " Else strWhereStatement = strWhereStatement & " OR "
                     End If
@@ -829,13 +829,13 @@ Module modReport
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " <= "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow5 In objGreaterThanDataSet.Tables(0).Rows
                         strValue = strValue & strQuote & Replace(objRow5("FieldValue"), "'", "''") & strQuote
-                        strCurrentBaseTable = strCurrentBaseTable & objRow5("FriendlyFieldValue")
+                        strFriendlyValues = strFriendlyValues & objRow5("FriendlyFieldValue")
                     Next
                     strPartWhereStatement = strPartWhereStatement & strValue
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then
                         If Not blnLastTableOR Then strWhereStatement = strWhereStatement & " AND " Else strWhereStatement = strWhereStatement & " OR "
                     End If
@@ -858,10 +858,10 @@ Module modReport
                     strPartWhereStatement = ""
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " is between "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow4 In objGreaterThanDataSet.Tables(0).Rows
                         If strValue > "" Then strValue = strValue & ","
-                        If strCurrentBaseTable > "" Then strCurrentBaseTable = strCurrentBaseTable & " or "
+                        If strFriendlyValues > "" Then strFriendlyValues = strFriendlyValues & " or "
                         Select Case objRow2("FieldType").ToString.ToUpper
                             Case "COMBO", "NUMBER", "NUMERIC"
                                 If strPartWhereStatement > "" Then strPartWhereStatement = strPartWhereStatement & " OR "
@@ -871,7 +871,7 @@ Module modReport
                                 strPartWhereStatement = strPartWhereStatement & "({" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}>=DateTime('" & Replace(objRow4("FriendlyFieldValue"), "'", "''") & "') AND {" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}<=DateTime('" & Replace(objRow4("FriendlyFieldValue2"), "'", "''") & " 23:59:59'))"
                             Case Else
                         End Select
-                        strCurrentBaseTable = strCurrentBaseTable & objRow4("FriendlyFieldValue") & " to " & objRow4("FriendlyFieldValue2")
+                        strFriendlyValues = strFriendlyValues & objRow4("FriendlyFieldValue") & " to " & objRow4("FriendlyFieldValue2")
                     Next
                     Select Case objRow2("FieldType").ToString.ToUpper
                         Case "COMBO", "NUMBER", "NUMERIC"
@@ -884,7 +884,7 @@ Module modReport
                     If Not blnLastTableOR Then
                         strPartWhereStatement = strWherePrefix & strPartWhereStatement
                     End If
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then
                         If Not blnLastTableOR Then strWhereStatement = strWhereStatement & " AND " Else strWhereStatement = strWhereStatement & " OR "
                     End If
@@ -907,10 +907,10 @@ Module modReport
                     strPartWhereStatement = ""
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " is Not Between "
                     strValue = ""
-                    strCurrentBaseTable = ""
+                    strFriendlyValues = ""
                     For Each objRow7 In objGreaterThanDataSet.Tables(0).Rows
                         If strValue > "" Then strValue = strValue & ","
-                        If strCurrentBaseTable > "" Then strCurrentBaseTable = strCurrentBaseTable & " or "
+                        If strFriendlyValues > "" Then strFriendlyValues = strFriendlyValues & " or "
                         Select Case objRow2("FieldType").ToString.ToUpper
                             Case "COMBO", "NUMBER", "NUMERIC"
                                 If strPartWhereStatement > "" Then strPartWhereStatement = strPartWhereStatement & " AND "
@@ -920,7 +920,7 @@ Module modReport
                                 strPartWhereStatement = strPartWhereStatement & "({" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}<DateTime('" & Replace(objRow7("FriendlyFieldValue"), "'", "''") & "') OR {" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}>DateTime('" & Replace(objRow7("FriendlyFieldValue2"), "'", "''") & " 23:59:59'))"
                             Case Else
                         End Select
-                        strCurrentBaseTable = strCurrentBaseTable & objRow7("FriendlyFieldValue") & " to " & objRow7("FriendlyFieldValue2")
+                        strFriendlyValues = strFriendlyValues & objRow7("FriendlyFieldValue") & " to " & objRow7("FriendlyFieldValue2")
                     Next
                     Select Case objRow2("FieldType").ToString.ToUpper
                         Case "COMBO", "NUMBER", "NUMERIC"
@@ -930,7 +930,7 @@ Module modReport
                         Case Else
                     End Select
 
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then strWhereStatement = strWhereStatement & " AND "
                     strWhereStatement = strWhereStatement & strPartWhereStatement
                     If strFullFriendlyWhereStatement > "" Then strFullFriendlyWhereStatement = strFullFriendlyWhereStatement & " AND "
@@ -939,18 +939,18 @@ Module modReport
 
 
                 ''And then all of the ones that don't equal
-                objNoPurchaseMethodSet = New DataSet
+                objNotEqualDataSet = New DataSet
                 strSQL = "Select * from tblTableSelectFieldDet where TableSelectID=" & lngTableSelectID & " AND FieldID=" & objRow2("TableFieldID") & " AND Operator='Does Not Equal' Order by FriendlyFieldValue"
-                Get_Dataset(objNoPurchaseMethodSet, strSQL, Report_Info)
-                If objNoPurchaseMethodSet.Tables(0).Rows.Count > 0 Then
+                Get_Dataset(objNotEqualDataSet, strSQL, Report_Info)
+                If objNotEqualDataSet.Tables(0).Rows.Count > 0 Then
                     strPartWhereStatement = ""
                     ''Change our friendly select statement
                     strFriendlyWhereStatement = objRow1("FriendlyName") & ": " & objRow2("FriendlyName") & " is NOT "
                     strValue = ""
-                    strCurrentBaseTable = ""
-                    For Each objRow6 In objNoPurchaseMethodSet.Tables(0).Rows
+                    strFriendlyValues = ""
+                    For Each objRow6 In objNotEqualDataSet.Tables(0).Rows
                         If strValue > "" Then strValue = strValue & Chr(254)
-                        If strCurrentBaseTable > "" Then strCurrentBaseTable = strCurrentBaseTable & " or "
+                        If strFriendlyValues > "" Then strFriendlyValues = strFriendlyValues & " or "
                         Select Case objRow2("FieldType").ToString.ToUpper
                             Case "COMBO", "NUMBER", "NUMERIC"
                                 If strPartWhereStatement > "" Then strPartWhereStatement = strPartWhereStatement & " AND "
@@ -960,7 +960,7 @@ Module modReport
                                 strPartWhereStatement = strPartWhereStatement & "({" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}<DateTime('" & Replace(objRow6("FriendlyFieldValue"), "'", "''") & "') OR {" & objRow1("BaseTable") & "." & objRow2("FieldName") & "}>DateTime('" & Replace(objRow6("FriendlyFieldValue"), "'", "''") & " 23:59:59'))"
                             Case Else
                         End Select
-                        strCurrentBaseTable = strCurrentBaseTable & objRow6("FriendlyFieldValue")
+                        strFriendlyValues = strFriendlyValues & objRow6("FriendlyFieldValue")
                     Next
                     Select Case objRow2("FieldType").ToString.ToUpper
                         Case "COMBO", "NUMBER", "NUMERIC"
@@ -970,7 +970,7 @@ Module modReport
                         Case Else
                     End Select
 
-                    strFriendlyWhereStatement = strFriendlyWhereStatement & strCurrentBaseTable
+                    strFriendlyWhereStatement = strFriendlyWhereStatement & strFriendlyValues
                     If strWhereStatement > "" Then strWhereStatement = strWhereStatement & " AND "
                     strWhereStatement = strWhereStatement & strPartWhereStatement
                     If strFullFriendlyWhereStatement > "" Then strFullFriendlyWhereStatement = strFullFriendlyWhereStatement & " AND "
@@ -986,7 +986,7 @@ Module modReport
                 Execute_SQL(strSQL, Report_Info)
 
                 strPartWhereStatement = ""
-                strCurrentBaseTable = ""
+                strFriendlyValues = ""
             Next
         Next
 
@@ -1057,7 +1057,7 @@ Module modReport
         Dim objDiskFileDestination As New CrystalDecisions.Shared.DiskFileDestinationOptions
         Dim objExchFolderDestination As New CrystalDecisions.Shared.ExchangeFolderDestinationOptions
         Dim objExportOptions As CrystalDecisions.Shared.ExportOptions
-        Dim strThing As String
+        Dim strOption As String
         Dim FoundFileName As System.IO.FileInfo
 
         Dim objMicrosoftMailDestination As New CrystalDecisions.Shared.MicrosoftMailDestinationOptions
@@ -1068,9 +1068,9 @@ Module modReport
         If Report_Info.OutputDestination > "" Then
             strFilePath = Report_Info.OutputDestination
         Else
-            For Each strThing In Report_Info.OutputOptions.Split(Chr(255))
-                If InStr(LCase(strThing), "diskfilename", CompareMethod.Text) Then
-                    strFilePath = strThing.Split(Chr(254))(1)
+            For Each strOption In Report_Info.OutputOptions.Split(Chr(255))
+                If InStr(LCase(strOption), "diskfilename", CompareMethod.Text) Then
+                    strFilePath = strOption.Split(Chr(254))(1)
                 End If
             Next
         End If
@@ -1126,10 +1126,10 @@ Module modReport
         Dim objTableSet As System.Data.DataSet
         Dim ParamDefinition As Object
         Dim objParamValue As Object
-        Dim strParamName As String
-        Dim strQueryName As String
+        Dim strValueKind As String
+        Dim strFieldName As String
+        Dim strDisplayName As String
         Dim strDataType As String
-        Dim strComboValue As String
         Dim objRow As Object
         Dim intMax As Long
         Dim strValue As String
@@ -1151,20 +1151,20 @@ Module modReport
             If ParamDefinition.reportname > "" Then
                 Continue For
             End If
-            strQueryName = ParamDefinition.FormulaName
-            strQueryName = Replace(strQueryName, "{", "")
-            strQueryName = Replace(strQueryName, "}", "")
+            strFieldName = ParamDefinition.FormulaName
+            strFieldName = Replace(strFieldName, "{", "")
+            strFieldName = Replace(strFieldName, "}", "")
             objTableSet = New System.Data.DataSet
-            strSQL = "Select * from tblReportDet where ReportID=" & lngReportID & " AND SortSelect like 'PARAM%' and FieldName='" & Replace(strQueryName, "'", "''") & "'"
+            strSQL = "Select * from tblReportDet where ReportID=" & lngReportID & " AND SortSelect like 'PARAM%' and FieldName='" & Replace(strFieldName, "'", "''") & "'"
             Get_Dataset(objTableSet, strSQL, Report_Info)
             If objTableSet.Tables(0).Rows.Count <> 1 Then
 
                 ''Get Max Query number
                 intMax = 0L
-                strDataType = ""
-                strComboValue = "TEXT"
+                strDisplayName = ""
+                strDataType = "TEXT"
                 strValue = ""
-                strParamName = ""
+                strValueKind = ""
                 strSQL = "select ReportID, max(cast(right(sortselect,len(sortselect)-5) as int)) as MaxParam " _
                     & " from tblReportDet where ReportID=" & lngReportID & " and SortSelect like 'PARAM%' Group by ReportID"
                 objReports = New System.Data.DataSet
@@ -1178,14 +1178,14 @@ Module modReport
                 objReports.Dispose()
                 GC.Collect()
                 intMax = intMax + 1
-                strParamName = ParamDefinition.parametervaluekind.ToString
-                Select Case strParamName
+                strValueKind = ParamDefinition.parametervaluekind.ToString
+                Select Case strValueKind
                     Case "BooleanParameter"
-                        strComboValue = "BOOLEAN"
+                        strDataType = "BOOLEAN"
                     Case "DateParameter"
-                        strComboValue = "DATE"
+                        strDataType = "DATE"
                     Case "StringParameter"
-                        strComboValue = "TEXT"
+                        strDataType = "TEXT"
                         For Each objParamValue In ParamDefinition.defaultvalues
                             strValue = objParamValue.Value.ToString
                         Next
@@ -1196,14 +1196,14 @@ Module modReport
                 Else
                     strValue = "NULL"
                 End If
-                strDataType = strQueryName
+                strDisplayName = strFieldName
                 Try
-                    strDataType = Replace(ParamDefinition.PromptText.ToString, "'", "''")
+                    strDisplayName = Replace(ParamDefinition.PromptText.ToString, "'", "''")
                 Catch
 
                 End Try
 
-                strSQL = "Insert into tblReportDet(ReportID,SortSelect,DataType,DisplayName,FieldName,ComboValue) values(" & lngReportID & ",'PARAM" & intMax & "','" & strComboValue & "','" & strDataType & "','" & Replace(strQueryName, "'", "''") & "'," & strValue & ")"
+                strSQL = "Insert into tblReportDet(ReportID,SortSelect,DataType,DisplayName,FieldName,ComboValue) values(" & lngReportID & ",'PARAM" & intMax & "','" & strDataType & "','" & strDisplayName & "','" & Replace(strFieldName, "'", "''") & "'," & strValue & ")"
                 Execute_SQL(strSQL, Report_Info)
                 intMax = intMax + 1
 
@@ -1227,7 +1227,7 @@ Module modReport
         Dim byFileData As Byte()
         Dim objUTF8 As System.Text.UTF8Encoding
         Dim oParam As SqlClient.SqlParameter
-        Dim comProduct As SqlClient.SqlCommand
+        Dim objCommand As SqlClient.SqlCommand
 
         objFinfo = New System.IO.FileInfo(WebDocument.FileName)
         FileSize = objFinfo.Length
@@ -1254,15 +1254,15 @@ Module modReport
                 & SQLDate(Now, True) & ",'" _
                 & Replace(WebDocument.Comment, "'", "''") & "',@BLOBValue)"
 
-            comProduct = New System.Data.SqlClient.SqlCommand(strSQL, WebDocument.Report_Info.SQLConn)
+            objCommand = New System.Data.SqlClient.SqlCommand(strSQL, WebDocument.Report_Info.SQLConn)
 
             oParam = New SqlClient.SqlParameter("@BLOBValue",
                   Data.SqlDbType.Binary,
                   byFileData.Length,
                   ParameterDirection.Input.ToString)
             oParam.Value = byFileData
-            comProduct.Parameters.Add(oParam)
-            comProduct.ExecuteNonQuery()
+            objCommand.Parameters.Add(oParam)
+            objCommand.ExecuteNonQuery()
         Catch
             MsgBox("There was an error writing " & WebDocument.FileName & " to the database with " & strSQL)
             Exit Sub
@@ -1380,12 +1380,12 @@ Module modReport
 
     End Sub
     Public Sub Open_File(ByVal strFileName As String)
-        Dim Openner As New System.Diagnostics.Process()
+        Dim Opener As New System.Diagnostics.Process()
         Dim starter As New System.Diagnostics.ProcessStartInfo(strFileName)
         starter.UseShellExecute = True
         starter.WindowStyle = ProcessWindowStyle.Normal
-        Openner.StartInfo = starter
-        Openner.Start()
+        Opener.StartInfo = starter
+        Opener.Start()
     End Sub
     Public Function Get_FileType(ByVal strFileName As String) As String
         Get_FileType = ""
