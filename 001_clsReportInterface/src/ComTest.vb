@@ -889,14 +889,12 @@ L0:
                     objWriter.Write(barrOutput, 0, barrOutput.Length)
                 End Using
                 Debug_to_Log("Wrote '" & strFileName & "'", WebDocument.Report_Info)
-                Dim strFilePath As String = ""
-                strFilePath = strFileName
                 Try
                     ' If opening fails, the user sees the path, and the written file is left in
                     ' place.
-                    Open_File(strFilePath)
+                    Open_File(strFileName)
                 Catch
-                    MsgBox("Can't open '" & strFilePath & "'")
+                    MsgBox("Can't open '" & strFileName & "'")
                 End Try
 
             Next

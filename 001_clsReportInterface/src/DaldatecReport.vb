@@ -1083,7 +1083,6 @@ Module DaldatecReport
                 ds = New DataSet
                 Call Get_Dataset(ds, strSQL, Report_Info)
                 frmWait.ProgressBar1.Maximum = ds.Tables(0).Rows.Count
-                frmWait.ProgressBar1.Maximum = ds.Tables(0).Rows.Count
                 i_NumRecords = 0
                 frmWait.ProgressBar1.Visible = True
                 For Each dr In ds.Tables(0).Rows

@@ -61,9 +61,7 @@ Public Class frmClearOptions
     ''' </summary>
     Public Property ClearStuff() As ClearInfo
         Get
-            Dim m_passClearInfo As ClearInfo
-            m_passClearInfo = passClearInfo
-            Return m_passClearInfo
+            Return passClearInfo
         End Get
         Set(ByVal value As ClearInfo)
             passClearInfo = value

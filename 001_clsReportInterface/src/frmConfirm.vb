@@ -12,9 +12,7 @@ Public Class frmConfirm
 
     Public Property Report_Info() As Report_Stuff
         Get
-            Dim m_Report_Info As New Report_Stuff
-            m_Report_Info = This_Report
-            Return m_Report_Info
+            Return This_Report
         End Get
         Set(ByVal value As Report_Stuff)
             This_Report = value

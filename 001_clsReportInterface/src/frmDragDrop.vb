@@ -34,7 +34,7 @@ Public Class frmDragDrop
     ''' Bound to three events so the file list follows the folder whether it was clicked, selected
     ''' or changed in code.
     ''' </summary>
-    Private Sub DirListBox1_SelectedindexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DirListBox1.SelectedIndexChanged, DirListBox1.Click, DirListBox1.Change
+    Private Sub DirListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DirListBox1.SelectedIndexChanged, DirListBox1.Click, DirListBox1.Change
         Try
             FileListBox1.Path = DirListBox1.Path
             FileListBox1.Refresh()

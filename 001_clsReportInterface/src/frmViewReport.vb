@@ -16,9 +16,7 @@ Friend Class frmViewReport
     ''' </summary>
     Public Property Report_Info() As Report_Stuff
         Get
-            Dim temp As Report_Stuff = New Report_Stuff
-            temp = This_Report
-            Return temp
+            Return This_Report
         End Get
         Set(ByVal Value As Report_Stuff)
             This_Report = Value
@@ -87,42 +85,43 @@ Friend Class frmViewReport
     End Sub
 
     ''' <summary>
-    ''' Turns the position of the chosen entry into a format; each case matches a list position,
-    ''' whatever order the cases are written in. For a position with no case, including -1 when
-    ''' nothing is chosen, only a message box appears and selectedNoFormat stays False, so
-    ''' ExportCompletion still calls Export with whatever format the report's options already hold.
+    ''' Turns the position of the chosen entry into a format: the list holds the ExportFormatType
+    ''' values in order, so a position is the format's value. For a position with no case,
+    ''' including -1 when nothing is chosen, only a message box appears and selectedNoFormat stays
+    ''' False, so ExportCompletion still calls Export with whatever format the report's options
+    ''' already hold.
     ''' </summary>
     Public Sub ExportSelection()
         Select Case exportTypesList.SelectedIndex
-            Case 0
-                ' The first entry has no export setup; the flag makes ExportCompletion skip Export
+            Case ExportFormatType.NoFormat
+                ' NoFormat has no export setup; the flag makes ExportCompletion skip Export
                 ' and show FORMAT_NOT_SUPPORTED instead.
                 selectedNoFormat = True
-            Case 1
+            Case ExportFormatType.CrystalReport
                 ConfigureExportToRpt()
-            Case 2
+            Case ExportFormatType.RichText
                 ConfigureExportToRtf()
-            Case 3
+            Case ExportFormatType.WordForWindows
                 ConfigureExportToDoc()
-            Case 4
+            Case ExportFormatType.Excel
                 ConfigureExportToXls()
-            Case 5
+            Case ExportFormatType.PortableDocFormat
                 ConfigureExportToPdf()
-            Case 6
+            Case ExportFormatType.HTML32
                 ConfigureExportToHtml32()
-            Case 7
+            Case ExportFormatType.HTML40
                 ConfigureExportToHtml40()
-            Case 10
+            Case ExportFormatType.CharacterSeparatedValues
                 ConfigureExportToCSV()
-            Case 12
+            Case ExportFormatType.EditableRTF
                 ConfigureExportToEditableRTF()
-            Case 8
+            Case ExportFormatType.ExcelRecord
                 ConfigureExportToRecordXls()
-            Case 9
+            Case ExportFormatType.Text
                 ConfigureExportToText()
-            Case 13
+            Case ExportFormatType.Xml
                 ConfigureExportToXML()
-            Case 11
+            Case ExportFormatType.TabSeperatedText
                 ConfigureExportToTabSeparatedText()
             Case Else
                 MsgBox("Whoops! Forgot " & exportTypesList.Text)

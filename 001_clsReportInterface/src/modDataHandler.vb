@@ -186,7 +186,7 @@ Module modDataHandler
             Ws.Close()
         Finally
             If Not Ws Is Nothing Then
-                CType(Ws, IDisposable).Dispose()
+                Ws.Dispose()
             End If
         End Try
 
