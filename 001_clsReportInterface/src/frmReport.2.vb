@@ -241,7 +241,7 @@ Partial Public Class frmReport
 
         DataGridReports.DisplayLayout.GroupByBox.Hidden = True
 
-        strMachineName = System.Environment.MachineName.ToString
+        strMachineName = System.Environment.MachineName
 
 
         strSQL = "Select distinct ReportGroup from tblReport  order by ReportGroup"
@@ -284,8 +284,8 @@ Partial Public Class frmReport
             MsgBox("Waah! We didn't get any data!")
         End If
 
-        ' Shows the caller's copy count in txtFields.
-        Me.txtFields.Text = intCopies
+        ' Shows the caller's copy count in txtCopies.
+        Me.txtCopies.Text = intCopies
 
         Grid_Layouts("Load", DataGridReports, "Reports")
         Grid_Layouts("Load", DataGridTables, "Tables")
@@ -343,7 +343,7 @@ Partial Public Class frmReport
     ''' </summary>
     Private Sub Populate_Report_Grid()
         Dim x As Integer
-        Dim strGroupBy, strSQL As String
+        Dim strCaption, strSQL As String
 
         dsReports.Clear()
 
@@ -370,8 +370,8 @@ Partial Public Class frmReport
         ' stay visible. For example, a column captioned "FileName" stays and one captioned
         ' "ReportID" is hidden.
         For x = 0 To DataGridReports.DisplayLayout.Bands(0).Columns.Count - 1
-            strGroupBy = DataGridReports.DisplayLayout.Bands(0).Columns(x).Header.Caption.ToLower
-            Select Case strGroupBy
+            strCaption = DataGridReports.DisplayLayout.Bands(0).Columns(x).Header.Caption.ToLower
+            Select Case strCaption
                 Case "description"
                 Case "comment"
                 Case "filename"

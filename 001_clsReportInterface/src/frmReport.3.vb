@@ -1,7 +1,6 @@
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Microsoft.VisualBasic.Compatibility
 Imports clsReportInterface.modReport
-Imports clsReportInterface.modDataAccess
 Imports clsReportInterface.modDataHandler
 
 
@@ -31,7 +30,7 @@ Partial Public Class frmReport
         Dim txtFld As TextBox
         Dim comboField As ComboBox
         Dim datasetComboTemp As DataSet
-        Dim datarowCombo As DataRow
+        Dim datarowParamUsed As DataRow
         Dim pickerdate As DateTimePicker
         Dim Group_Number As Integer
         Dim Working_Prompt_Value As String
@@ -99,9 +98,9 @@ Partial Public Class frmReport
             'Now we determine if this particular Parameter has been previously selected or not.
             dsParamUsed.Clear()
 
-            Dim strOutputType As String
+            Dim strParamValue As String
 
-            strOutputType = ""
+            strParamValue = ""
 
             ' Single quotes in the name are doubled so the name stays inside the SQL string
             ' literal.
@@ -109,15 +108,15 @@ Partial Public Class frmReport
             Get_Dataset(dsParamUsed, strSQL, Report_Info)
             If dsParamUsed.Tables(0).Rows.Count > 0 Then
                 ' If several saved rows match, the last one read wins.
-                For Each datarowCombo In dsParamUsed.Tables(0).Rows
-                    strOutputType = datarowCombo("ParameterValue")
+                For Each datarowParamUsed In dsParamUsed.Tables(0).Rows
+                    strParamValue = datarowParamUsed("ParameterValue")
                 Next
             Else
-                strOutputType = ""
+                strParamValue = ""
                 ' With no saved value, the definition's DefaultValue is used when it is not empty;
                 ' otherwise the value stays empty.
                 If datarowReportDetail("DefaultValue") > "" Then
-                    strOutputType = datarowReportDetail("DefaultValue")
+                    strParamValue = datarowReportDetail("DefaultValue")
                 End If
 
             End If
@@ -129,8 +128,8 @@ Partial Public Class frmReport
             If datarowReportDetail("DataType").ToString.ToUpper = "BOOLEAN" Then
                 ' Brings saved "True" and "Yes" to "1" so the check box test below has a single
                 ' form; any other value, "False" included, leaves the box unchecked.
-                If strOutputType = "True" Or strOutputType = "Yes" Then
-                    strOutputType = "1"
+                If strParamValue = "True" Or strParamValue = "Yes" Then
+                    strParamValue = "1"
                 End If
             End If
 
@@ -143,7 +142,7 @@ Partial Public Class frmReport
                     With chkField
                         .Text = ""
 
-                        If strOutputType = "1" Then
+                        If strParamValue = "1" Then
                             chkField.Checked = True
                         Else
                             chkField.Checked = False
@@ -169,8 +168,8 @@ Partial Public Class frmReport
                         ' Today is the fallback; a saved string is converted to a date, and if
                         ' that fails the error is skipped and Today stays.
                         .Value = Today()
-                        If strOutputType > "" Then
-                            .Value = strOutputType
+                        If strParamValue > "" Then
+                            .Value = strParamValue
                         End If
                         .Name = datarowReportDetail("SortSelect").ToString.ToUpper & "Value"
                         .Location = New Point(intHoldLeft, intHoldTop)
@@ -193,8 +192,8 @@ Partial Public Class frmReport
                         .Tag = strFriendly
                         .TabIndex = intTabIndexCount
                         .Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
-                        If strOutputType > "" Then
-                            .Text = strOutputType
+                        If strParamValue > "" Then
+                            .Text = strParamValue
                         End If
 
                         ' Every NUMBER or NUMERIC box gets NumberBox_KeyPress for its key presses.
@@ -219,7 +218,7 @@ Partial Public Class frmReport
                             .TabIndex = intTabIndexCount
                             .Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
                             .Width = intTextBoxWidth
-                            .Text = strOutputType
+                            .Text = strParamValue
                         End With
                         TabSetup.Controls.Add(txtFld)
 
@@ -263,7 +262,7 @@ Partial Public Class frmReport
                                     comboField.Items.Add(Working_Prompt_Value.Trim)
                                 Next
                             End If
-                            .Text = strOutputType
+                            .Text = strParamValue
 
 
                         End With
@@ -301,7 +300,7 @@ Partial Public Class frmReport
         ' Marks the tab as built from the current definition.
         booUseCurrentSetup = True
     End Sub
-    Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblReportName.Click
+    Private Sub lblReportName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblReportName.Click
 
     End Sub
     ''' <summary>
@@ -327,8 +326,7 @@ Partial Public Class frmReport
         Dim dsTempRequired As DataSet
         dsTempRequired = Nothing
 
-        ' Only PARAM1 to PARAM20 are visited, whatever the value of lngMaxParams.
-        For intCounter = 1 To 20
+        For intCounter = 1 To lngMaxParams
             For Each ctrCurrentControl In Me.TabSetup.Controls.Find("PARAM" & intCounter & "Value", True)
                 If ctrCurrentControl.GetType Is GetType(TextBox) AndAlso CType(ctrCurrentControl, TextBox).Text.Trim = "" And False Then
                     MsgBox("All required selections must be filled in!")
@@ -357,8 +355,8 @@ Partial Public Class frmReport
                 Try
                     Get_Dataset(dsTempRequired, strSQL, Report_Info)
 
-                    For Each datarowProcessString As DataRow In dsTempRequired.Tables(0).Rows
-                        lngReportUseID = datarowProcessString("ReportUseID")
+                    For Each datarowReportUse As DataRow In dsTempRequired.Tables(0).Rows
+                        lngReportUseID = datarowReportUse("ReportUseID")
                     Next
                 Catch
                 End Try
@@ -464,10 +462,10 @@ Partial Public Class frmReport
                 strSQL = "select tblTableSelect.* from tblReportUseTableSelect inner join tblTableSelect on tblReportUseTableSelect.TableSelectID=tblTableSelect.TableSelectID inner join tblTable on tblTableSelect.TableID=tblTable.TableID where tblReportUseTableSelect.ReportUseID=" & lngReportUseID & " and tblTable.BaseTable='tblAgency'"
                 Get_Dataset(dsAgencySelect, strSQL, Report_Info)
                 If dsAgencySelect.Tables(0).Rows.Count > 0 Then
-                    For Each datarowTempRequired As DataRow In dsAgencySelect.Tables(0).Rows
+                    For Each datarowAgencySelect As DataRow In dsAgencySelect.Tables(0).Rows
                         ' Braces are removed so a report field like {tblAgency.Active}=1 becomes
                         ' SQL tblAgency.Active=1; each table selection adds another AND.
-                        strStatementAgencyWhere = strStatementAgencyWhere & " AND  " & Replace(Replace(datarowTempRequired("SelectSQL"), "{", ""), "}", "")
+                        strStatementAgencyWhere = strStatementAgencyWhere & " AND  " & Replace(Replace(datarowAgencySelect("SelectSQL"), "{", ""), "}", "")
                     Next
                 End If
 
@@ -503,7 +501,6 @@ Partial Public Class frmReport
                 "inner join (Select AgencyID, count(OrderID) as Qty from tblOrder where PickedUp=1 group by AgencyID) as qryAgencyXOrder on tblAgency.AgencyID=qryAgencyxOrder.AgencyID " & _
                 strStatementAgencyWhere & " " & _
                 "order by agencyref"
-                Dim temp_time As DateTime = Now()
                 Get_Dataset(dsAgency, strSQL, Report_Info)
                 ' Answering No gives the cursor back and leaves the handler before any export.
                 If MsgBox("Are you sure you want to export statements for " & dsAgency.Tables(0).Rows.Count & " agencies?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo, vbNullString) = vbNo Then Me.Cursor = Cursors.Arrow : Exit Sub
@@ -519,14 +516,14 @@ Partial Public Class frmReport
                 progressBarExport.Visible = True
                 lblProgress.Visible = True
                 cmdOK.Enabled = False
-                For Each datarowTempRequired As DataRow In dsAgency.Tables(0).Rows
+                For Each datarowAgency As DataRow In dsAgency.Tables(0).Rows
                     ' Narrows the saved formula to one agency, doubling quotes in AgencyRef; the
                     ' report is refreshed and its parameters set again before exporting.
-                    Report_Info.ReportObject.RecordSelectionFormula = strRecordSelection & " AND {tblAgency.AgencyRef}='" & Replace(datarowTempRequired("AgencyRef"), "'", "''") & "'"
+                    Report_Info.ReportObject.RecordSelectionFormula = strRecordSelection & " AND {tblAgency.AgencyRef}='" & Replace(datarowAgency("AgencyRef"), "'", "''") & "'"
                     Report_Info.ReportObject.Refresh()
                     Set_Report_Parameters(Report_Info)
                     progressBarExport.Value += 1
-                    lblProgress.Text = "Now exporting " & datarowTempRequired("AgencyRef") & " - " & datarowTempRequired("AgencyName") & " (" & progressBarExport.Value & "/" & dsAgency.Tables(0).Rows.Count & ")"
+                    lblProgress.Text = "Now exporting " & datarowAgency("AgencyRef") & " - " & datarowAgency("AgencyName") & " (" & progressBarExport.Value & "/" & dsAgency.Tables(0).Rows.Count & ")"
                     ' The path is the same for every agency, so each PDF overwrites the one before
                     ' it after that one has been filed.
                     Dim strFilePathPDF As String = gstrUserPath & "\Statement " & strWebDocDate & ".PDF"
@@ -537,7 +534,7 @@ Partial Public Class frmReport
                         Try
                             wda.WebDocumentType = ("Statement")
                             wda.EntityRef = ("Statement " & strWebDocDate)
-                            wda.EntityID = (datarowTempRequired("AgencyID"))
+                            wda.EntityID = (datarowAgency("AgencyID"))
                             wda.EntityType = ("Agency")
                             wda.FileName = (strFilePathPDF)
                             wda.FileType = ("Adobe Acrobat")
@@ -545,7 +542,7 @@ Partial Public Class frmReport
                             wda.Comment = ("")
                             wda.WebDocumentID = (0)
                             Write_File_To_DB(wda)
-                        Catch ex6 As Exception
+                        Catch ex As Exception
                             MsgBox("Exported to " & strFilePathPDF & ", but failed writing to database")
                         End Try
                     Catch ex As Exception
@@ -575,8 +572,8 @@ Partial Public Class frmReport
         Me.Cursor = Cursors.Arrow
 
         ' The copy count is read only after processing.
-        If Not String.IsNullOrEmpty(txtFields.Text) Then
-            intCopies = CInt(txtFields.Text)
+        If Not String.IsNullOrEmpty(txtCopies.Text) Then
+            intCopies = CInt(txtCopies.Text)
         End If
 
     End Sub

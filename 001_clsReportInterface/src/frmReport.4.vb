@@ -100,22 +100,22 @@ Find_Use:
             ' Searches TabSetup and all its child controls for controls named PARAM1Value,
             ' PARAM2Value and so on, up to lngMaxParams. Each control's Tag holds the parameter
             ' name.
-            Dim GC() As Control = CType(TabSetup.Controls.Find("PARAM" & i & "Value", True), Control())
-            Dim PC As Control
-            For Each PC In GC
+            Dim ctrFound() As Control = TabSetup.Controls.Find("PARAM" & i & "Value", True)
+            Dim ctrParam As Control
+            For Each ctrParam In ctrFound
                 strParamValue = ""
-                If PC.GetType Is GetType(System.Windows.Forms.ComboBox) Or PC.GetType Is GetType(System.Windows.Forms.TextBox) Then
-                    strParamValue = PC.Text
+                If ctrParam.GetType Is GetType(System.Windows.Forms.ComboBox) Or ctrParam.GetType Is GetType(System.Windows.Forms.TextBox) Then
+                    strParamValue = ctrParam.Text
                 End If
-                If PC.GetType Is GetType(System.Windows.Forms.DateTimePicker) Then
+                If ctrParam.GetType Is GetType(System.Windows.Forms.DateTimePicker) Then
                     ' Passes the picker's text through CDate before storing it as the string
                     ' value.
-                    strParamValue = CDate(PC.Text)
+                    strParamValue = CDate(ctrParam.Text)
                 End If
-                If PC.GetType Is GetType(System.Windows.Forms.CheckBox) Then
+                If ctrParam.GetType Is GetType(System.Windows.Forms.CheckBox) Then
                     ' Takes the last character of the check box's ToString text. A "0" is stored
                     ' as False and any other character as True.
-                    strParamValue = Microsoft.VisualBasic.Right(PC.ToString, 1)
+                    strParamValue = Microsoft.VisualBasic.Right(ctrParam.ToString, 1)
                     If strParamValue = "0" Then
                         strParamValue = "False"
                     Else
@@ -128,17 +128,17 @@ Find_Use:
                 If strParamString > "" Then
                     strParamString = strParamString & Chr(255)
                 End If
-                strParamString = strParamString & PC.Tag & "=" & strParamValue
+                strParamString = strParamString & ctrParam.Tag & "=" & strParamValue
                 dsParamTest.Clear()
                 ' An insert is prepared by default. The select that follows checks whether this
                 ' ReportUseID already has a row for the parameter name, and if so the insert is
                 ' swapped for an update. This keeps one row per name.
-                strSQL = "Insert into tblReportUseParameter (ReportUseID,ParameterName,ParameterValue) VALUES(" & lngReportUseID & ",'" & Replace(PC.Tag, "'", "''") & "','" & Replace(strParamValue, "'", "''") & "')"
-                strParamTest = "Select * from tblReportUseParameter  where ReportUseID=" & lngReportUseID & " AND ParameterName='" & Replace(PC.Tag, "'", "''") & "'"
+                strSQL = "Insert into tblReportUseParameter (ReportUseID,ParameterName,ParameterValue) VALUES(" & lngReportUseID & ",'" & Replace(ctrParam.Tag, "'", "''") & "','" & Replace(strParamValue, "'", "''") & "')"
+                strParamTest = "Select * from tblReportUseParameter  where ReportUseID=" & lngReportUseID & " AND ParameterName='" & Replace(ctrParam.Tag, "'", "''") & "'"
                 Get_Dataset(dsParamTest, strParamTest, Report_Info)
 
                 If dsParamTest.Tables(0).Rows.Count > 0 Then
-                    strSQL = "Update tblReportUseParameter set ParameterValue='" & Replace(strParamValue, "'", "''") & "' where ReportUseID=" & lngReportUseID & " AND ParameterName='" & Replace(PC.Tag, "'", "''") & "'"
+                    strSQL = "Update tblReportUseParameter set ParameterValue='" & Replace(strParamValue, "'", "''") & "' where ReportUseID=" & lngReportUseID & " AND ParameterName='" & Replace(ctrParam.Tag, "'", "''") & "'"
                 End If
                 Try
                     ' A failed insert or update is swallowed, so the loop goes on with the

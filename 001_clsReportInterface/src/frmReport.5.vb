@@ -288,16 +288,16 @@ Partial Public Class frmReport : Inherits System.Windows.Forms.Form
                 ' controls; a missing number yields an empty array and adds nothing.
                 For Each aController As System.Windows.Forms.Control In TabSetup.Controls.Find("PARAM" & lngCounter & "Value", True)
                     strParamValue = ""
-                    If aController.[GetType]() Is GetType(System.Windows.Forms.ComboBox) Or aController.[GetType]() Is GetType(System.Windows.Forms.TextBox) Then
+                    If aController.GetType Is GetType(System.Windows.Forms.ComboBox) Or aController.GetType Is GetType(System.Windows.Forms.TextBox) Then
                         strParamValue = aController.Text
                     End If
-                    If aController.[GetType]() Is GetType(System.Windows.Forms.DateTimePicker) Then
+                    If aController.GetType Is GetType(System.Windows.Forms.DateTimePicker) Then
                         Dim dtmParam As System.Windows.Forms.DateTimePicker = aController
                         ' Assigning the DateTime to a string uses the current culture's default
                         ' date format.
                         strParamValue = dtmParam.Value
                     End If
-                    If aController.[GetType]() Is GetType(System.Windows.Forms.CheckBox) Then
+                    If aController.GetType Is GetType(System.Windows.Forms.CheckBox) Then
                         ' CheckBox.ToString ends with its numeric CheckState, so a trailing 0
                         ' means False and any other digit, including indeterminate, gives True.
                         strParamValue = Strings.Right(aController.ToString, 1)

@@ -446,7 +446,7 @@ Partial Public Class frmReport
     Private Sub DataGridTables_AfterColPosChanged(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.AfterColPosChangedEventArgs) Handles DataGridTables.AfterColPosChanged
         Grid_Layouts("Save", DataGridTables, "Tables")
     End Sub
-    Private Sub DataGridtables_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles DataGridTables.InitializeLayout
+    Private Sub DataGridTables_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles DataGridTables.InitializeLayout
 
     End Sub
     ''' <summary>
@@ -501,7 +501,7 @@ Partial Public Class frmReport
         If lngTableSelectID = 0 Then
             ' Now() is turned into text in the current culture's date format, so two headers made
             ' by the same user on the same machine within one second get the same name.
-            mySelectName = "**Created on " & Now() & " by " & Report_Info.UserID & " on " & System.Environment.MachineName.ToString
+            mySelectName = "**Created on " & Now() & " by " & Report_Info.UserID & " on " & System.Environment.MachineName
             SQL = "Insert into tblTableSelect (UserID,TableID,FriendlyName, SelectSQL, FriendlySelectSQL) Values" & _
                     "('" & Replace(Report_Info.UserID, "'", "''") & "'," & lngTableID & ",'" & _
                         Replace(mySelectName, "'", "''") & "','',''" & ")"

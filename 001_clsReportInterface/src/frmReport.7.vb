@@ -80,7 +80,7 @@ Partial Public Class frmReport
             Populate_Grid_Combo()
         End If
     End Sub
-    Private Sub Label5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblChooseSavedParams.Click
+    Private Sub lblChooseSavedParams_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblChooseSavedParams.Click
 
     End Sub
 
@@ -341,11 +341,11 @@ Partial Public Class frmReport
         booValueChanged = True
     End Sub
 
-    Private Sub cmbValues2_SelectedIndexChanged1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbValues2.SelectedIndexChanged
+    Private Sub cmbValues2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbValues2.SelectedIndexChanged
         booValueChanged = True
     End Sub
 
-    Private Sub cmbValues2_SelectedindexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbValues2.SelectedValueChanged
+    Private Sub cmbValues2_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbValues2.SelectedValueChanged
         booValueChanged = True
     End Sub
 

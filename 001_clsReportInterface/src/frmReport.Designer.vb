@@ -104,7 +104,7 @@ Partial Public Class frmReport
         Me.TabSetup = New System.Windows.Forms.TabPage
         Me.lblOutput = New System.Windows.Forms.Label
         Me.lblCopies = New System.Windows.Forms.Label
-        Me.txtFields = New System.Windows.Forms.TextBox
+        Me.txtCopies = New System.Windows.Forms.TextBox
         Me.lblReportName = New System.Windows.Forms.Label
         Me.TabReports = New System.Windows.Forms.TabPage
         Me.pnlReportGrid = New System.Windows.Forms.Panel
@@ -878,7 +878,7 @@ Partial Public Class frmReport
         '
         Me.TabSetup.Controls.Add(Me.lblOutput)
         Me.TabSetup.Controls.Add(Me.lblCopies)
-        Me.TabSetup.Controls.Add(Me.txtFields)
+        Me.TabSetup.Controls.Add(Me.txtCopies)
         Me.TabSetup.Controls.Add(Me.lblReportName)
         Me.TabSetup.Location = New System.Drawing.Point(4, 22)
         Me.TabSetup.Name = "TabSetup"
@@ -910,14 +910,14 @@ Partial Public Class frmReport
         Me.lblCopies.Text = "Copies?"
         Me.lblCopies.Visible = False
         '
-        'txtFields
+        'txtCopies
         '
-        Me.txtFields.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.txtFields.Location = New System.Drawing.Point(229, 116)
-        Me.txtFields.Name = "txtFields"
-        Me.txtFields.Size = New System.Drawing.Size(50, 20)
-        Me.txtFields.TabIndex = 12
-        Me.txtFields.Visible = False
+        Me.txtCopies.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.txtCopies.Location = New System.Drawing.Point(229, 116)
+        Me.txtCopies.Name = "txtCopies"
+        Me.txtCopies.Size = New System.Drawing.Size(50, 20)
+        Me.txtCopies.TabIndex = 12
+        Me.txtCopies.Visible = False
         '
         'lblReportName
         '

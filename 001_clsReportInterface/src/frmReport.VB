@@ -28,7 +28,7 @@ Partial Public Class frmReport
     Friend WithEvents TabSetup As System.Windows.Forms.TabPage
     Friend WithEvents lblOutput As System.Windows.Forms.Label
     Friend WithEvents lblCopies As System.Windows.Forms.Label
-    Friend WithEvents txtFields As System.Windows.Forms.TextBox
+    Friend WithEvents txtCopies As System.Windows.Forms.TextBox
     Friend WithEvents lblReportName As System.Windows.Forms.Label
     Friend WithEvents TabReports As System.Windows.Forms.TabPage
     Friend WithEvents pnlReportGrid As System.Windows.Forms.Panel
