@@ -452,15 +452,14 @@ Public Class InteropUserControl
     ''' that row's band, and a row must be active.
     ''' </summary>
     Public Function GetCellValue(ByVal strCellName As String) As Object
-        Dim strData As Object = UltraGrid1.ActiveRow.Cells(strCellName).Value
-        GetCellValue = strData
+        GetCellValue = UltraGrid1.ActiveRow.Cells(strCellName).Value
     End Function
 
     ''' <summary>
     ''' Builds an OR list of keys from the rows that are not filtered out, walking from the row
-    ''' GetRow(0) returns through its siblings. For example, keys 5 and 9 under AgencyID give
-    ''' "(tblAgency.AgencyID = 5 OR tblAgency.AgencyID = 9)". It returns "" when the key column is
-    ''' not supported, no row exists, or every row is filtered out.
+    ''' GetRow(ChildRow.First) returns through its siblings. For example, keys 5 and 9 under
+    ''' AgencyID give "(tblAgency.AgencyID = 5 OR tblAgency.AgencyID = 9)". It returns "" when the
+    ''' key column is not supported, no row exists, or every row is filtered out.
     ''' </summary>
     Public Function Return_IDs() As String
         Dim lngID As Long
@@ -475,7 +474,7 @@ Public Class InteropUserControl
 
         ' Uses the class field rowSelected1 as its cursor, so the last row visited remains stored
         ' there after the call.
-        rowSelected1 = UltraGrid1.GetRow(0)
+        rowSelected1 = UltraGrid1.GetRow(ChildRow.First)
         If rowSelected1 Is Nothing Then Return qryString
         If Not rowSelected1.IsFilteredOut Then
             qryString = "(" & strTabName & "." & strColumnID & " = " & rowSelected1.Cells(strColumnID).Value
@@ -678,7 +677,7 @@ Public Class InteropUserControl
             If strGridName = "Replenish" Then
                 UltraGrid1.Refresh()
 
-                rowSelected = UltraGrid1.GetRow(0)
+                rowSelected = UltraGrid1.GetRow(ChildRow.First)
                 Do
                     rowSelected.Cells("ExtraColumn").Value = False
                     If rowSelected.Cells("Selected").Value = "Y" Then
@@ -763,7 +762,7 @@ Err_Executed:
             If strGridName = "Replenish" Then
                 UltraGrid1.Refresh()
 
-                rowSelected = UltraGrid1.GetRow(0)
+                rowSelected = UltraGrid1.GetRow(ChildRow.First)
                 Do
                     rowSelected.Cells("ExtraColumn").Value = False
                     If rowSelected.Cells("Selected").Value = "Y" Then
@@ -789,12 +788,12 @@ Err_Executed:
     ''' returns True only if the write and close both succeed; any exception makes it return False.
     ''' </summary>
     Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
-        Dim objReader As StreamWriter
+        Dim objWriter As StreamWriter
         SaveTextToFile = False
         Try
-            objReader = New StreamWriter(FullPath)
-            objReader.Write(strData)
-            objReader.Close()
+            objWriter = New StreamWriter(FullPath)
+            objWriter.Write(strData)
+            objWriter.Close()
             SaveTextToFile = True
         Catch Ex As Exception
             ErrInfo = Ex.Message
@@ -810,14 +809,13 @@ Err_Executed:
 
         Dim strSelectAgencySQL As String = "SELECT * FROM tblAgency WHERE ParentAgencyID = 0"
         Dim strSelectChildrenSQL As String = "SELECT * FROM tblAgency WHERE ParentAgencyID <> 0"
-        Dim gstrConnectData As String = strConnectionStr
         Dim dataAdapt As System.Data.SqlClient.SqlDataAdapter
         Dim dataCommand As System.Data.SqlClient.SqlCommand
         Dim dataConnection As System.Data.SqlClient.SqlConnection
 
         Dim dataSet As DataSet
 
-        dataConnection = New System.Data.SqlClient.SqlConnection(gstrConnectData)
+        dataConnection = New System.Data.SqlClient.SqlConnection(strConnectionStr)
 
         dataConnection.Open()
 
@@ -1179,7 +1177,7 @@ Err_Executed:
         SetFormat()
 
         'select first row (if one was returned)
-        UltraGrid1.ActiveRow = UltraGrid1.GetRow(0)
+        UltraGrid1.ActiveRow = UltraGrid1.GetRow(ChildRow.First)
         ' Only a row that exists is marked selected, so an empty result leaves no selection.
         If UltraGrid1.ActiveRow IsNot Nothing Then
             UltraGrid1.ActiveRow.Selected = True
@@ -1282,7 +1280,7 @@ Err_Executed:
                     ReportName = row2("ReportName")
                     CompletefilterString = " ("
                     intRecordCount = UltraGrid1.Rows.FilteredInRowCount
-                    Dim Row As UltraGridRow() = New UltraGridRow(200) {}
+                    Dim Row As UltraGridRow()
 
                     'If there are no records selected exit
                     Row = UltraGrid1.Rows.GetFilteredInNonGroupByRows()
@@ -1342,7 +1340,7 @@ Err_Executed:
                     System.Windows.Forms.Cursor.Current = Cursors.Default
                     CompletefilterString = " ("
                     intRecordCount = UltraGrid1.Rows.FilteredInRowCount
-                    Dim Row As UltraGridRow() = New UltraGridRow(200) {}
+                    Dim Row As UltraGridRow()
 
                     'If there are no agencies selected exit
                     Row = UltraGrid1.Rows.GetFilteredInNonGroupByRows()
@@ -1465,10 +1463,10 @@ Err_Executed:
             ' gives, ends the search.
             If e.Control Then strSearch = InputBox("Find What?", strGridName, strSearch)
             If strSearch = "" Then Exit Sub
-            ' A new term restarts from the row GetRow(0) returns. The same term moves to the row
-            ' after the active one, if there is one.
+            ' A new term restarts from the row GetRow(ChildRow.First) returns. The same term moves
+            ' to the row after the active one, if there is one.
             If strSearch <> strLastSearchString Then
-                rowSelected = UltraGrid1.GetRow(0)
+                rowSelected = UltraGrid1.GetRow(ChildRow.First)
             Else
                 rowSelected = UltraGrid1.ActiveRow
                 If rowSelected.HasNextSibling(True) = True Then
@@ -1477,7 +1475,7 @@ Err_Executed:
             End If
             strLastSearchString = strSearch
 
-            Dim linReply As Long
+            Dim lngReply As Long
             Do
                 UltraGrid1.Focus()
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1513,9 +1511,9 @@ Err_Executed:
                     ' At the last sibling, the user chooses whether to start again from the top.
                     If rowSelected.HasNextSibling(True) = False Then
                         System.Windows.Forms.Cursor.Current = Cursors.Default
-                        linReply = MsgBox("Do you want to start from the top? ", MsgBoxStyle.YesNo + MsgBoxStyle.Question)
-                        If linReply = vbYes Then
-                            rowSelected = UltraGrid1.GetRow(0)
+                        lngReply = MsgBox("Do you want to start from the top? ", MsgBoxStyle.YesNo + MsgBoxStyle.Question)
+                        If lngReply = vbYes Then
+                            rowSelected = UltraGrid1.GetRow(ChildRow.First)
                             Exit Do
                         Else
                             UltraGrid1.Focus()
@@ -1534,7 +1532,7 @@ Err_Executed:
 
                 Loop
 
-            Loop While linReply = vbYes
+            Loop While lngReply = vbYes
             System.Windows.Forms.Cursor.Current = Cursors.Default
         Else
             ' Other Ctrl or Alt combinations only refocus the grid and return, so they never reach

@@ -10,7 +10,7 @@ Public Class clsRowLoop
     Public Shared Event EndOfRows(ByVal StartingRow As Infragistics.Win.UltraWinGrid.UltraGridRow, ByRef EventData As Object)
     Public Shared Event RowFound(ByVal Row As Infragistics.Win.UltraWinGrid.UltraGridRow, ByRef EventData As Object, ByRef Cancel As Boolean, ByVal SentFrom As String)
 
-    Public Sub LoopThroughRows(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal StartingRow As Infragistics.Win.UltraWinGrid.UltraGridRow, ByVal SentFrom as string, Optional ByVal IncludeChildren As Boolean = True, Optional ByVal SpanBands As Boolean = True, Optional ByVal IgnoreHidden As Boolean = False, Optional ByVal IgnoreChildrenIfCollapsed As Boolean = False, Optional ByVal EventData As Object = Nothing)
+    Public Sub LoopThroughRows(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal StartingRow As Infragistics.Win.UltraWinGrid.UltraGridRow, ByVal SentFrom As String, Optional ByVal IncludeChildren As Boolean = True, Optional ByVal SpanBands As Boolean = True, Optional ByVal IgnoreHidden As Boolean = False, Optional ByVal IgnoreChildrenIfCollapsed As Boolean = False, Optional ByVal EventData As Object = Nothing)
         On Error GoTo ErrHand
 
         If grid Is Nothing Then Exit Sub
@@ -40,7 +40,7 @@ ErrHand:
     End Sub
 
     Private Function IterateRows(ByVal Row As Infragistics.Win.UltraWinGrid.UltraGridRow, ByVal IgnoreHidden As Boolean, ByVal GetChildren As Boolean, _
-    ByVal SpanBands As Boolean, ByVal IgnoreChildrenIfCollapsed As Boolean, ByVal EventData As Object, ByVal SentFrom as string) As Boolean
+    ByVal SpanBands As Boolean, ByVal IgnoreChildrenIfCollapsed As Boolean, ByVal EventData As Object, ByVal SentFrom As String) As Boolean
         Dim Cancel As Boolean
         On Error Resume Next
         Dim tmpRow As Infragistics.Win.UltraWinGrid.UltraGridRow
