@@ -328,7 +328,7 @@ Partial Public Class frmReport
 
         For intCounter = 1 To lngMaxParams
             For Each ctrCurrentControl In Me.TabSetup.Controls.Find("PARAM" & intCounter & "Value", True)
-                If ctrCurrentControl.GetType Is GetType(TextBox) AndAlso CType(ctrCurrentControl, TextBox).Text.Trim = "" And False Then
+                If ctrCurrentControl.GetType Is GetType(TextBox) AndAlso ctrCurrentControl.Text.Trim = "" And False Then
                     MsgBox("All required selections must be filled in!")
                     ctrCurrentControl.Focus()
                     Exit Sub
